@@ -3,7 +3,7 @@ Option Explicit On
 
 Imports System.Data.SqlClient        'for SQL server connection
 Imports System.Data.OleDb   'for OLEDB connection
-Imports Microsoft.Data.Odbc  'for ODBC connection
+Imports System.Data.Odbc  'for ODBC connection
 Imports System.Data.OracleClient    'for Oracle server connection
 Imports System.Windows.Forms
 
@@ -2338,9 +2338,9 @@ Public Class DataLayer
         Select Case Me.m_enumCnnDBOpt
 
             ' Only the options listed here are handled. Any other value of ConnectDBOpt runs
-            ' nothing and leaves intRtnVal, dsResult and LastErr untouched. ORACLE_ODBC_Driver
+            ' nothing and leaves intRtnVal, dsResult and LastErr untouched. ORACLE_CLIENT
             ' goes to the OracleClient path, not to ODBC.
-            Case DBCnnOpt.MS_SqlClient
+            Case DBCnnOpt.MS_SQL_CLIENT
                 '----------------------------------------------------------------------
                 ' SQL Server
                 ExecSP_MSSQL(strProcName, _
@@ -2349,13 +2349,14 @@ Public Class DataLayer
                              dsResult, _
                              strTableName)
                 '----------------------------------------------------------------------
-            Case DBCnnOpt.AutoCADProvider_OLEDB, _
-                DBCnnOpt.IBM_DB2_OLEDB, _
-                DBCnnOpt.IBMDA400_OLEDB, _
-                DBCnnOpt.IBMDB2_OLEDB, _
-                DBCnnOpt.Microsoft_Jet_OLEDB, _
-                DBCnnOpt.MSDAORA_OLEDB, _
-                DBCnnOpt.SQLOLEDB_OLEDB
+            Case DBCnnOpt.MS_SQL_OLE_ODBC, _
+                DBCnnOpt.MS_SQL_OLEDB, _
+                DBCnnOpt.MS_ACCESS_OLEDB, _
+                DBCnnOpt.VFP_OLEDB, _
+                DBCnnOpt.MS_EXCEL_OLEDB, _
+                DBCnnOpt.MYSQL_OLEDB, _
+                DBCnnOpt.ORACLE_OLEDB, _
+                DBCnnOpt.OLEDB
 
                 ' OLE DB providers
                 ExecSP_OLEDB(strProcName, _
@@ -2364,17 +2365,16 @@ Public Class DataLayer
                              dsResult, _
                              strTableName)
                 '----------------------------------------------------------------------
-            Case DBCnnOpt.AdvantageODBC, _
-                DBCnnOpt.dBASE_Files, _
-                DBCnnOpt.FoxPro_Vfp6_0_Driver, _
-                DBCnnOpt.IBM_iSeries_Access_ODBC_Driver, _
-                DBCnnOpt.MySQL_ODBC_3_51_Driver, _
-                DBCnnOpt.MS_Access_Database, _
-                DBCnnOpt.MS_Access_wDBQ_User_Selected, _
-                DBCnnOpt.Microsoft_Text_Driver, _
-                DBCnnOpt.Microsoft_Excel_Driver, _
-                DBCnnOpt.OdbcODBC_Driver, _
-                DBCnnOpt.PostGreSQL7_0_ODBC_Driver
+            Case DBCnnOpt.MS_SQL, _
+                DBCnnOpt.MS_ACCESS, _
+                DBCnnOpt.VFP_DBC, _
+                DBCnnOpt.VFP_DBF, _
+                DBCnnOpt.MS_EXCEL, _
+                DBCnnOpt.MYSQL_ODBC, _
+                DBCnnOpt.ORACLE_ODBC, _
+                DBCnnOpt.DSN, _
+                DBCnnOpt.TEXT, _
+                DBCnnOpt.ODBC
                 '----------------------------------------------------------------------
                 ' ODBC drivers
                 ExecSP_ODBC(strProcName, _
@@ -2383,7 +2383,7 @@ Public Class DataLayer
                             dsResult, _
                             strTableName)
                 '----------------------------------------------------------------------
-            Case DBCnnOpt.ORACLE_ODBC_Driver
+            Case DBCnnOpt.ORACLE_CLIENT
                 '----------------------------------------------------------------------
                 ' Oracle server
                 ExecSP_ORACLE(strProcName, _
@@ -3137,9 +3137,9 @@ Public Class DataLayer
         Select Case Me.m_enumCnnDBOpt
 
             ' Only the options listed here are handled. Any other value runs nothing and leaves
-            ' intRtnVal, dsResult and LastErr untouched. ORACLE_ODBC_Driver goes to the
+            ' intRtnVal, dsResult and LastErr untouched. ORACLE_CLIENT goes to the
             ' OracleClient path.
-            Case DBCnnOpt.MS_SqlClient
+            Case DBCnnOpt.MS_SQL_CLIENT
                 '----------------------------------------------------------------------
                 ' SQL Server
                 ExecSQL_MSSQL(strSQLCmd, _
@@ -3148,13 +3148,14 @@ Public Class DataLayer
                               dsResult, _
                               strTableName)
                 '----------------------------------------------------------------------
-            Case DBCnnOpt.AutoCADProvider_OLEDB, _
-                DBCnnOpt.IBM_DB2_OLEDB, _
-                DBCnnOpt.IBMDA400_OLEDB, _
-                DBCnnOpt.IBMDB2_OLEDB, _
-                DBCnnOpt.Microsoft_Jet_OLEDB, _
-                DBCnnOpt.MSDAORA_OLEDB, _
-                DBCnnOpt.SQLOLEDB_OLEDB
+            Case DBCnnOpt.MS_SQL_OLE_ODBC, _
+                DBCnnOpt.MS_SQL_OLEDB, _
+                DBCnnOpt.MS_ACCESS_OLEDB, _
+                DBCnnOpt.VFP_OLEDB, _
+                DBCnnOpt.MS_EXCEL_OLEDB, _
+                DBCnnOpt.MYSQL_OLEDB, _
+                DBCnnOpt.ORACLE_OLEDB, _
+                DBCnnOpt.OLEDB
 
                 ' OLE DB providers
                 ExecSQL_OLEDB(strSQLCmd, _
@@ -3163,17 +3164,16 @@ Public Class DataLayer
                               dsResult, _
                               strTableName)
                 '----------------------------------------------------------------------
-            Case DBCnnOpt.AdvantageODBC, _
-                DBCnnOpt.dBASE_Files, _
-                DBCnnOpt.FoxPro_Vfp6_0_Driver, _
-                DBCnnOpt.IBM_iSeries_Access_ODBC_Driver, _
-                DBCnnOpt.MySQL_ODBC_3_51_Driver, _
-                DBCnnOpt.MS_Access_Database, _
-                DBCnnOpt.MS_Access_wDBQ_User_Selected, _
-                DBCnnOpt.Microsoft_Text_Driver, _
-                DBCnnOpt.Microsoft_Excel_Driver, _
-                DBCnnOpt.OdbcODBC_Driver, _
-                DBCnnOpt.PostGreSQL7_0_ODBC_Driver
+            Case DBCnnOpt.MS_SQL, _
+                DBCnnOpt.MS_ACCESS, _
+                DBCnnOpt.VFP_DBC, _
+                DBCnnOpt.VFP_DBF, _
+                DBCnnOpt.MS_EXCEL, _
+                DBCnnOpt.MYSQL_ODBC, _
+                DBCnnOpt.ORACLE_ODBC, _
+                DBCnnOpt.DSN, _
+                DBCnnOpt.TEXT, _
+                DBCnnOpt.ODBC
                 '----------------------------------------------------------------------
                 ' ODBC drivers
                 ExecSQL_ODBC(strSQLCmd, _
@@ -3182,7 +3182,7 @@ Public Class DataLayer
                              dsResult, _
                              strTableName)
                 '----------------------------------------------------------------------
-            Case DBCnnOpt.ORACLE_ODBC_Driver
+            Case DBCnnOpt.ORACLE_CLIENT
                 '----------------------------------------------------------------------
                 ' Oracle server
                 ExecSQL_ORACLE(strSQLCmd, _

@@ -1909,7 +1909,7 @@ Public Class OpenDBConnection
             ' a required field is empty.
             Select Case m_enumCnnDBOpt
                 ' Driver, server, database and user have been checked before this point.
-                Case DBCnnOpt.MS_SQL_OLE_ODBC_DRIVER
+                Case DBCnnOpt.MS_SQL_OLE_ODBC
                     Call Valid_MS_SQL_OLE_ODBC()
                     ' The provider key comes first and the driver follows in braces.
                     stbConnect.Append("Provider=")
@@ -1957,7 +1957,7 @@ Public Class OpenDBConnection
                         stbConnect.Append("false")
                     End If
                 ' Server, database and user have been checked before this point.
-                Case DBCnnOpt.MS_SQL_OLEDB_DRIVER
+                Case DBCnnOpt.MS_SQL_OLEDB
                     Call Valid_MS_SQL_OLEDB()
                     ' An empty provider defaults to sqloledb.
                     stbConnect.Append("Provider=")
@@ -2000,7 +2000,7 @@ Public Class OpenDBConnection
                         stbConnect.Append("false")
                     End If
                 ' Driver, server, database and user have been checked before this point.
-                Case DBCnnOpt.MS_SQL_DRIVER
+                Case DBCnnOpt.MS_SQL
                     Call Valid_MS_SQL()
                     ' This option sends no provider key, so it suits a direct ODBC connection.
                     stbConnect.Append("driver=")
@@ -2036,7 +2036,7 @@ Public Class OpenDBConnection
                         stbConnect.Append("false")
                     End If
                 ' Server, database and user have been checked before this point.
-                Case DBCnnOpt.MSSQL_CLIENT
+                Case DBCnnOpt.MS_SQL_CLIENT
                     Call Valid_MS_SQL_CLIENT()
                     stbConnect.Append("Network Library=")
                     m_strProtocol.Trim()
@@ -2082,7 +2082,7 @@ Public Class OpenDBConnection
                         stbConnect.Append("false")
                     End If
                 ' Driver, database file and user have been checked before this point.
-                Case DBCnnOpt.MS_Access_Drive
+                Case DBCnnOpt.MS_ACCESS
                     Call Valid_MS_ACCESS()
                     ' The database file path is sent last, as dbq.
                     stbConnect.Append("driver=")
@@ -2096,7 +2096,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(";dbq=")
                     stbConnect.Append(m_strDB)
                 ' Database file and user have been checked before this point.
-                Case DBCnnOpt.MS_Access_Drive_OLEDB
+                Case DBCnnOpt.MS_ACCESS_OLEDB
                     Call Valid_MS_ACCESS_OLEDB()
                     stbConnect.Append("Provider=")
                     m_strProvider.Trim()
@@ -2123,7 +2123,7 @@ Public Class OpenDBConnection
                         stbConnect.Append(m_intMSAccessOpenMode)
                     End If
                 ' Driver and database have been checked before this point.
-                Case DBCnnOpt.Visual_FoxPro_DBC
+                Case DBCnnOpt.VFP_DBC
                     Call Valid_VFP_DBC()
                     stbConnect.Append("driver=")
                     stbConnect.Append("{")
@@ -2142,7 +2142,7 @@ Public Class OpenDBConnection
                         stbConnect.Append(";exclusive=no")
                     End If
                 ' Driver and folder have been checked before this point.
-                Case DBCnnOpt.Visual_FoxPro_DBF
+                Case DBCnnOpt.VFP_DBF
                     Call Valid_VFP_DBF()
                     stbConnect.Append("driver=")
                     stbConnect.Append("{")
@@ -2159,7 +2159,7 @@ Public Class OpenDBConnection
                         stbConnect.Append(";exclusive=no")
                     End If
                 ' The provider default applies when Provider is empty.
-                Case DBCnnOpt.Visual_FoxPro_DBC_OLEDB
+                Case DBCnnOpt.VFP_OLEDB
                     stbConnect.Append("Provider=")
                     ' An empty provider defaults to vfpoledb.1.
                     If m_strProvider.ToString = "" Then
@@ -2181,7 +2181,7 @@ Public Class OpenDBConnection
                     ' MACHINE is always sent as the collating sequence.
                     stbConnect.Append(";Collating Sequence=MACHINE")
                 ' Driver and workbook path have been checked before this point.
-                Case DBCnnOpt.MS_Excel_Driver
+                Case DBCnnOpt.MS_EXCEL
                     Call Valid_MS_Excel()
                     stbConnect.Append("driver=")
                     stbConnect.Append("{")
@@ -2192,7 +2192,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(";dbq=")
                     stbConnect.Append(m_strDB)
                 ' The workbook path has been checked before this point.
-                Case DBCnnOpt.MS_Excel_Driver_OLEDB
+                Case DBCnnOpt.MS_EXCEL_OLEDB
                     Call Valid_MS_Excel_OLEDB()
                     ' The provider is fixed for this option, so any Provider value is ignored.
                     ' The Extended Properties value is wrapped in doubled quotes so that its
@@ -2262,7 +2262,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(";Pwd=")
                     stbConnect.Append(m_strPwd)
                 ' Server and user have been checked before this point.
-                Case DBCnnOpt.Oracle9_OLEDB
+                Case DBCnnOpt.ORACLE_OLEDB
                     Call Valid_ORACLE_OLEDB()
                     stbConnect.Append("Provider=")
                     m_strProvider.Trim()
@@ -2281,7 +2281,7 @@ Public Class OpenDBConnection
                     ' oledb.net=true is always appended for this option.
                     stbConnect.Append(";oledb.net=true")
                 ' Driver, server and user have been checked before this point.
-                Case DBCnnOpt.Oracle91_ODBC
+                Case DBCnnOpt.ORACLE_ODBC
                     Call Valid_ORACLE_ODBC()
                     stbConnect.Append("Driver={")
                     stbConnect.Append(m_strDrv)
@@ -2309,7 +2309,7 @@ Public Class OpenDBConnection
                     ' StringBuilder.Append on a Boolean writes "True" or "False".
                     stbConnect.Append(m_blnIntegratedSecurity)
                 ' The DSN name has been checked before this point.
-                Case DBCnnOpt.MS_ODBC_DSN
+                Case DBCnnOpt.DSN
                     Call Valid_DSN()
                     stbConnect.Append("dsn=")
                     ' The database field carries the DSN name.
@@ -2329,7 +2329,7 @@ Public Class OpenDBConnection
                         stbConnect.Append(m_strPwd)
                     End If
                 ' Driver and folder have been checked before this point.
-                Case DBCnnOpt.Text_ODBC_Driver
+                Case DBCnnOpt.TEXT
                     Call Valid_Text()
                     stbConnect.Append("driver=")
                     stbConnect.Append("{")
@@ -2355,7 +2355,7 @@ Public Class OpenDBConnection
 
                 ' The driver and at least one of server or database have been checked before
                 ' this point.
-                Case DBCnnOpt.ODBC_Connection
+                Case DBCnnOpt.ODBC
                     Call Valid_ODBC()
                     ' The driver is always written first in braces, before the server or file
                     ' keys.
@@ -2396,7 +2396,7 @@ Public Class OpenDBConnection
                     End If
                 ' The provider and at least one of server or database have been checked before
                 ' this point.
-                Case DBCnnOpt.OLEDB_Connection
+                Case DBCnnOpt.OLEDB
                     Call Valid_OLEDB()
                     stbConnect.Append("Provider=")
                     ' No default provider is supplied for this option. Valid_OLEDB has already
@@ -2632,7 +2632,7 @@ Public Class OpenDBConnection
     ''' This will create and open a Database connection.
     ''' </summary>
     ''' <param name="cn">a database connection</param>
-    Public Sub OpenConnection(ByRef cn As Microsoft.Data.Odbc.OdbcConnection)
+    Public Sub OpenConnection(ByRef cn As System.Data.Odbc.OdbcConnection)
 
         ' The procedure names differ per overload so the log shows which connection type
         ' failed.
@@ -2665,7 +2665,7 @@ Public Class OpenDBConnection
             ' to open.
             strConnectString.Trim()
             If m_intRtn = 0 Then
-                cn = New Microsoft.Data.Odbc.OdbcConnection
+                cn = New System.Data.Odbc.OdbcConnection
                 cn.ConnectionString = strConnectString
                 ' Only the ODBC overload copies m_intCnnTimeOut onto the connection object.
                 ' The SqlClient, OLE DB and Oracle overloads get a timeout only if the

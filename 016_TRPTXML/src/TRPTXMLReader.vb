@@ -433,8 +433,8 @@ Public Class TRPTXMLReader
                                         If elementCount > tempelementCount Then
 
                                             'add new search node
-                                            AddSearchListNode(strElementSearchKey, SearchByWhichItem.Key, _
-                                                                SearchResultOption.First, SearchList)
+                                            AddSearchListNode(strElementSearchKey, SearchByWhichItem.KeySearch, _
+                                                                SearchResultOption.Equal, SearchList)
 
                                             'replace current searchkey with latest occurrence
                                             'make sure that always exact search node
@@ -458,7 +458,7 @@ Public Class TRPTXMLReader
 
                                         'if at root element
                                         'create first node in list
-                                        CurNode = m_XMLList.InsertNode(NodeInsertAction.InsertLast, _
+                                        CurNode = m_XMLList.InsertNode(NodeInsertAction.AfterCurrentNode, _
                                                                       m_XMLList.LastNode)
 
                                     Else
@@ -471,7 +471,7 @@ Public Class TRPTXMLReader
 
                                             If ChildNode IsNot Nothing Then
 
-                                                ' InsertLast appends after the parent's last child.
+                                                ' AfterCurrentNode at LastNode appends after the parent's last child.
                                                 ' The header is written back to FirstChildNode
                                                 ' because inserting into an empty chain creates that
                                                 ' header.
@@ -483,7 +483,7 @@ Public Class TRPTXMLReader
                                                 End If
 
                                                 'insert node into list
-                                                CurNode = ChildXMLList.InsertNode(NodeInsertAction.InsertLast, _
+                                                CurNode = ChildXMLList.InsertNode(NodeInsertAction.AfterCurrentNode, _
                                                                                            ChildXMLList.LastNode)
 
                                                 If ChildXMLList.ErrorException Is Nothing Then

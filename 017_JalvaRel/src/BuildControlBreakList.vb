@@ -77,7 +77,7 @@ Public Class BuildControlBreakList
         Try
 
             With (csl)
-                csn = .InsertAtBack(strKey, SolvoRio.CListEnum.SearchByWhichItem.dataValue, SolvoRio.CListEnum.SearchResultOption.ReturnFirstItemOnly)
+                csn = .InsertAtBack(strKey, SolvoRio.CListEnum.SearchByWhichItem.KeySearch, SolvoRio.CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
                     ' The found node is dropped if the list reports an error.
                     CheckControlBreakWhetherExist = m_ControlBreak.SearchNodeBySearchedList(csl)
@@ -260,15 +260,15 @@ Public Class BuildControlBreakList
 
             With (csl)
                 ''     the following section will get /report/database_connection section in __xml.ini
-                csn = .InsertAtBack(m_CurrRptKey, SolvoRio.CListEnum.SearchByWhichItem.dataValue, SolvoRio.CListEnum.SearchResultOption.ReturnFirstItemOnly)
+                csn = .InsertAtBack(m_CurrRptKey, SolvoRio.CListEnum.SearchByWhichItem.KeySearch, SolvoRio.CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csn = .InsertAtBack("database_connection", SolvoRio.CListEnum.SearchByWhichItem.dataValue, SolvoRio.CListEnum.SearchResultOption.ReturnFirstItemOnly)
+                    csn = .InsertAtBack("database_connection", SolvoRio.CListEnum.SearchByWhichItem.KeySearch, SolvoRio.CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csn = .InsertAtBack(cstrMainSQLSect, SolvoRio.CListEnum.SearchByWhichItem.dataValue, SolvoRio.CListEnum.SearchResultOption.ReturnFirstItemOnly)
+                    csn = .InsertAtBack(cstrMainSQLSect, SolvoRio.CListEnum.SearchByWhichItem.KeySearch, SolvoRio.CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csn = .InsertAtBack("sql_statement", SolvoRio.CListEnum.SearchByWhichItem.dataValue, SolvoRio.CListEnum.SearchResultOption.ReturnFirstItemOnly)
+                    csn = .InsertAtBack("sql_statement", SolvoRio.CListEnum.SearchByWhichItem.KeySearch, SolvoRio.CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
                     ' If the SQL node is missing, nothing is built and ControlBreakList stays

@@ -165,7 +165,7 @@ Public Class BuildReportTotalBreakList
             TempCollection.HeaderNode = clTotCell.FirstChildNode
             m_Child = clDetailCell.FirstChildNode
             Do Until m_Child Is Nothing
-                objFindNode = objSearchList.InsertAtBack(m_Child.KeyValue, CListEnum.SearchByWhichItem.SearchByKey, CListEnum.SearchResultOption.ExactMatch)
+                objFindNode = objSearchList.InsertAtBack(m_Child.KeyValue, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
                 m_ExObj = objSearchList.ErrorException
                 If objSearchList.ErrorException Is Nothing Then
                     objChildNode = TempCollection.SearchNodeBySearchedList(objSearchList)
@@ -244,15 +244,15 @@ Public Class BuildReportTotalBreakList
                 ' The search path is the report key, then report_detail, then the group's own key,
                 ' so the detail cell must carry exactly the same key as the control break group
                 ' node. Each step runs only while the search list has no error.
-                objSearchNode = .InsertAtBack(m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKey, CListEnum.SearchResultOption.ExactMatch)
+                objSearchNode = .InsertAtBack(m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    objSearchNode = .InsertAtBack(cstrReportDetailSection, CListEnum.SearchByWhichItem.SearchByKey, CListEnum.SearchResultOption.ExactMatch)
+                    objSearchNode = .InsertAtBack(cstrReportDetailSection, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
                 Else
                     m_ExObj = .ErrorException
                 End If
 
                 If .ErrorException Is Nothing Then
-                    objSearchNode = .InsertAtBack(m_strKey, CListEnum.SearchByWhichItem.SearchByKey, CListEnum.SearchResultOption.ExactMatch)
+                    objSearchNode = .InsertAtBack(m_strKey, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
                 Else
                     m_ExObj = .ErrorException
                 End If
@@ -329,9 +329,9 @@ Public Class BuildReportTotalBreakList
                 ' The path is the report key, then report_control_break, with exact matching. A
                 ' missing section, or one without child groups, ends quietly without setting an
                 ' error.
-                objSearchNode = .InsertAtBack(m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKey, CListEnum.SearchResultOption.ExactMatch)
+                objSearchNode = .InsertAtBack(m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    objSearchNode = .InsertAtBack(cstrControlBreakSection, CListEnum.SearchByWhichItem.SearchByKey, CListEnum.SearchResultOption.ExactMatch)
+                    objSearchNode = .InsertAtBack(cstrControlBreakSection, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
 
                 End If
 

@@ -91,9 +91,9 @@ Public Class JalvaRel
                     ' The search path runs from the report key through "report_configuration"
                     ' to "output_media". For key "R1" the value under
                     ' R1/report_configuration/output_media is returned.
-                    srchNode = .InsertAtBack(strKey, CListEnum.SearchByWhichItem.DataKey)
-                    srchNode = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.DataKey)
-                    srchNode = .InsertAtBack("output_media", CListEnum.SearchByWhichItem.DataKey)
+                    srchNode = .InsertAtBack(strKey, CListEnum.SearchByWhichItem.KeySearch)
+                    srchNode = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch)
+                    srchNode = .InsertAtBack("output_media", CListEnum.SearchByWhichItem.KeySearch)
                     objNode = m_XMLList.SearchNodeBySearchedList(objSL)
                     ' When the list recorded a search error, the result stays "", which
                     ' matches no print routine, so that report is skipped.

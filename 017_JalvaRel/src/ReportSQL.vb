@@ -75,8 +75,8 @@ Public Class ReportSQL
             Select Case strDBType.Trim.ToLower
                 Case "dsn", "odbc" : Return DBCnnOpt.ODBC
                 Case "oledb" : Return DBCnnOpt.OLEDB
-                Case "sqlclient" : Return DBCnnOpt.SqlServer
-                Case "oracleclient" : Return DBCnnOpt.OracleClient
+                Case "sqlclient" : Return DBCnnOpt.MS_SQL_CLIENT
+                Case "oracleclient" : Return DBCnnOpt.ORACLE_CLIENT
             End Select
 
         Catch ex As System.Exception

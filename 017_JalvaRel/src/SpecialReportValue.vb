@@ -99,22 +99,22 @@ Public Class SpecialReportValue
 
             With searchList
                 searchNode = .InsertAtBack(m_CurrRptKey, _
-                                        CListEnum.SearchByWhichItem.DataValue, _
-                                        CListEnum.SearchResultOption.EqualTo)
+                                        CListEnum.SearchByWhichItem.KeySearch, _
+                                        CListEnum.SearchResultOption.Equal)
 
 
                 If .ErrorException Is Nothing Then
                     searchNode = .InsertAtBack("database_connection", _
-                            CListEnum.SearchByWhichItem.DataValue, _
-                            CListEnum.SearchResultOption.EqualTo)
+                            CListEnum.SearchByWhichItem.KeySearch, _
+                            CListEnum.SearchResultOption.Equal)
                 Else
                     m_ExObj = .ErrorException
                 End If
 
                 If .ErrorException Is Nothing Then
                     searchNode = .InsertAtBack(strSQLSection, _
-                            CListEnum.SearchByWhichItem.DataValue, _
-                            CListEnum.SearchResultOption.EqualTo)
+                            CListEnum.SearchByWhichItem.KeySearch, _
+                            CListEnum.SearchResultOption.Equal)
 
                 Else
                     m_ExObj = .ErrorException
@@ -123,8 +123,8 @@ Public Class SpecialReportValue
 
                 If .ErrorException Is Nothing Then
                     searchNode = .InsertAtBack("connection_type", _
-                        CListEnum.SearchByWhichItem.DataValue, _
-                        CListEnum.SearchResultOption.EqualTo)
+                        CListEnum.SearchByWhichItem.KeySearch, _
+                        CListEnum.SearchResultOption.Equal)
                 End If
 
                 If .ErrorException Is Nothing Then
@@ -301,7 +301,7 @@ Public Class SpecialReportValue
                     strRtn = objFillPattern.FillStringPattern( _
                             myRow.Item(strField).ToString, _
                             strPattern, _
-                            StringFormatPattern.StringFillPatternEnum.FillStringDirection.LeftToRight)
+                            StringFormatPattern.StringFillPatternEnum.FillStringDirection.FromLeft)
 
                 Case "System.Boolean"
                     strRtn = myRow.Item(strField).ToString
@@ -372,7 +372,7 @@ Public Class SpecialReportValue
                     strRtn = objFillPattern.FillStringPattern( _
                             myRow.Item(intField).ToString, _
                             strPattern, _
-                            StringFormatPattern.StringFillPatternEnum.FillStringDirection.LeftToRight)
+                            StringFormatPattern.StringFillPatternEnum.FillStringDirection.FromLeft)
 
                 Case "System.Boolean"
                     strRtn = myRow.Item(intField).ToString
@@ -1218,12 +1218,12 @@ Public Class SpecialReportValue
                         strVarPattern = m_Pages.ToString(strPattern)
 
                     Case "reportid"
-                        objFillPattern = New StringFormatPattern.StringFillPattern(m_ReportID, strPattern, StringFormatPattern.StringFillPatternEnum.FillStringDirection.LeftToRight)
+                        objFillPattern = New StringFormatPattern.StringFillPattern(m_ReportID, strPattern, StringFormatPattern.StringFillPatternEnum.FillStringDirection.FromLeft)
                         strVarPattern = objFillPattern.PatternResult
 
 
                     Case "reportname"
-                        objFillPattern = New StringFormatPattern.StringFillPattern(m_ReportName, strPattern, StringFormatPattern.StringFillPatternEnum.FillStringDirection.LeftToRight)
+                        objFillPattern = New StringFormatPattern.StringFillPattern(m_ReportName, strPattern, StringFormatPattern.StringFillPatternEnum.FillStringDirection.FromLeft)
                         strVarPattern = objFillPattern.PatternResult
 
                     Case "date"

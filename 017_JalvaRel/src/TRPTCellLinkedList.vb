@@ -61,76 +61,76 @@ Public Class TRPTCellLinkedList
 
             With SNode
                 Select Case .SearchCompareOption
-                    Case SolvoRio.CListEnum.SearchResultOption.CompareEQ
+                    Case SolvoRio.CListEnum.SearchResultOption.Equal
 
                         Select Case .SearchOption
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByName
+                            Case SolvoRio.CListEnum.SearchByWhichItem.DataSearch
                                 ' SearchValue is on the left, so CompareGT, CompareLT and the rest
                                 ' match by how SearchValue compares to the cell, mirroring
                                 ' SearchNodeRoutine.
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellContent) = 0 Then
                                     blnFound = True
                                 End If
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByID
+                            Case SolvoRio.CListEnum.SearchByWhichItem.KeySearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellID) = 0 Then
                                     blnFound = True
                                 End If
                         End Select
-                    Case SolvoRio.CListEnum.SearchResultOption.CompareGT
+                    Case SolvoRio.CListEnum.SearchResultOption.Greater
                         Select Case .SearchOption
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByName
+                            Case SolvoRio.CListEnum.SearchByWhichItem.DataSearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellContent) > 0 Then
                                     blnFound = True
                                 End If
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByID
+                            Case SolvoRio.CListEnum.SearchByWhichItem.KeySearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellID) > 0 Then
                                     blnFound = True
                                 End If
                         End Select
-                    Case SolvoRio.CListEnum.SearchResultOption.CompareGTE
+                    Case SolvoRio.CListEnum.SearchResultOption.GreaterAndEqual
                         Select Case .SearchOption
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByName
+                            Case SolvoRio.CListEnum.SearchByWhichItem.DataSearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellContent) >= 0 Then
                                     blnFound = True
                                 End If
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByID
+                            Case SolvoRio.CListEnum.SearchByWhichItem.KeySearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellID) >= 0 Then
                                     blnFound = True
                                 End If
                         End Select
 
-                    Case SolvoRio.CListEnum.SearchResultOption.CompareLT
+                    Case SolvoRio.CListEnum.SearchResultOption.Less
 
                         Select Case .SearchOption
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByName
+                            Case SolvoRio.CListEnum.SearchByWhichItem.DataSearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellContent) < 0 Then
                                     blnFound = True
                                 End If
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByID
+                            Case SolvoRio.CListEnum.SearchByWhichItem.KeySearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellID) < 0 Then
                                     blnFound = True
                                 End If
                         End Select
-                    Case SolvoRio.CListEnum.SearchResultOption.CompareLTE
+                    Case SolvoRio.CListEnum.SearchResultOption.LessAndEqual
 
                         Select Case .SearchOption
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByName
+                            Case SolvoRio.CListEnum.SearchByWhichItem.DataSearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellContent) <= 0 Then
                                     blnFound = True
                                 End If
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByID
+                            Case SolvoRio.CListEnum.SearchByWhichItem.KeySearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellID) <= 0 Then
                                     blnFound = True
                                 End If
                         End Select
-                    Case SolvoRio.CListEnum.SearchResultOption.NotCompare
+                    Case SolvoRio.CListEnum.SearchResultOption.NotEqual
 
                         Select Case .SearchOption
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByName
+                            Case SolvoRio.CListEnum.SearchByWhichItem.DataSearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellContent) <> 0 Then
                                     blnFound = True
                                 End If
-                            Case SolvoRio.CListEnum.SearchByWhichItem.ByID
+                            Case SolvoRio.CListEnum.SearchByWhichItem.KeySearch
                                 If .SearchValue.CompareTo(RefNode.ReportCell.CellID) <> 0 Then
                                     blnFound = True
                                 End If
@@ -157,7 +157,7 @@ Public Class TRPTCellLinkedList
     Private Function SearchingWebNode(ByVal StartNode As TRPTCellListNode, ByVal SearchStartNode As SolvoRio.CSearchNode) As TRPTCellLinkedList
         Dim blnFound As Boolean = False
         Dim blnSecondFound As Boolean = False
-        Dim LastNode, SecondStartNode As TRPTCellListNode, MatchedLinkedList As TRPTCellLinkedList, TheSearchNode As SolvoRio.CSearchNode
+        Dim LastNode As TRPTCellListNode, MatchedLinkedList As TRPTCellLinkedList, TheSearchNode, SecondStartNode As SolvoRio.CSearchNode
 
         MatchedLinkedList = Nothing
         LastNode = StartNode
@@ -727,11 +727,11 @@ Public Class TRPTCellLinkedList
 
 
                     Select Case ByItem
-                        Case SolvoRio.CListEnum.SearchByWhichItem.ByName
+                        Case SolvoRio.CListEnum.SearchByWhichItem.DataSearch
 
                             Select Case SearchResult
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Equal_To
+                                Case SolvoRio.CListEnum.SearchResultNode.Equal
                                     ' ItemValue is the left operand, so Greater_Than matches cells
                                     ' whose content sorts below ItemValue: "M".CompareTo("C") is
                                     ' positive, so a cell holding "C" matches ItemValue "M".
@@ -739,27 +739,27 @@ Public Class TRPTCellLinkedList
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Greater_Than
+                                Case SolvoRio.CListEnum.SearchResultNode.Greater
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellContent) > 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Greater_Than_Equal_To
+                                Case SolvoRio.CListEnum.SearchResultNode.GreaterAndEqual
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellContent) >= 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Less_Than
+                                Case SolvoRio.CListEnum.SearchResultNode.Less
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellContent) < 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Less_Than_Equal_To
+                                Case SolvoRio.CListEnum.SearchResultNode.LessAndEqual
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellContent) <= 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Not_Equal_To
+                                Case SolvoRio.CListEnum.SearchResultNode.NotEqual
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellContent) <> 0 Then
                                         blnFound = True
                                     End If
@@ -767,34 +767,34 @@ Public Class TRPTCellLinkedList
 
                             End Select
 
-                        Case SolvoRio.CListEnum.SearchByWhichItem.ByID
+                        Case SolvoRio.CListEnum.SearchByWhichItem.KeySearch
                             Select Case SearchResult
-                                Case SolvoRio.CListEnum.SearchResultNode.Equal_To
+                                Case SolvoRio.CListEnum.SearchResultNode.Equal
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellID) = 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Greater_Than
+                                Case SolvoRio.CListEnum.SearchResultNode.Greater
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellID) > 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Greater_Than_Equal_To
+                                Case SolvoRio.CListEnum.SearchResultNode.GreaterAndEqual
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellID) >= 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Less_Than
+                                Case SolvoRio.CListEnum.SearchResultNode.Less
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellID) < 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Less_Than_Equal_To
+                                Case SolvoRio.CListEnum.SearchResultNode.LessAndEqual
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellID) <= 0 Then
                                         blnFound = True
                                     End If
 
-                                Case SolvoRio.CListEnum.SearchResultNode.Not_Equal_To
+                                Case SolvoRio.CListEnum.SearchResultNode.NotEqual
 
                                     If ItemValue.CompareTo(RefNode.ReportCell.CellID) <> 0 Then
                                         blnFound = True

@@ -209,15 +209,15 @@ Public Class TWinPrint
             Me.m_RptBreak = CType(0, Single)
             '--
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_break", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_break", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
 
                 If .ErrorException Is Nothing Then
@@ -261,15 +261,15 @@ Public Class TWinPrint
         Try
             Me.m_CALLANIXEncrypted = False
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_type", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_type", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
 
                 If .ErrorException Is Nothing Then
@@ -314,15 +314,15 @@ Public Class TWinPrint
         Dim clnNode As CListNode = Nothing, sngResult As Single = 0.0
         Try
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("page_break", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("page_break", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
 
                 If .ErrorException Is Nothing Then
@@ -362,15 +362,15 @@ Public Class TWinPrint
 
         Try
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("output_printer", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("output_printer", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
 
                 If .ErrorException Is Nothing Then
@@ -411,15 +411,15 @@ Public Class TWinPrint
 
         Try
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("printer_resolution", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("printer_resolution", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
 
                 If .ErrorException Is Nothing Then
@@ -462,15 +462,15 @@ Public Class TWinPrint
         blnFlag = False
         Try
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack(strMargin, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack(strMargin, CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
 
                 End If
                 If .ErrorException Is Nothing Then
@@ -511,15 +511,15 @@ Public Class TWinPrint
         Try
             Me.m_CALLANIXEncrypted = False
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("callanix_encrypted", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("callanix_encrypted", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
 
                 If .ErrorException Is Nothing Then
@@ -571,15 +571,15 @@ Public Class TWinPrint
         strValue = ""
         Try
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("paper_direction", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("paper_direction", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
 
                 If .ErrorException Is Nothing Then
@@ -624,15 +624,15 @@ Public Class TWinPrint
 
         Try
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("report_configuration", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("paper_size", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("paper_size", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
 
                 End If
 
@@ -824,25 +824,25 @@ Public Class TWinPrint
             strConnect = "" : strSQL = "" : strConnectDBType = ""
             '-- Find the sql node
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("database_connection", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("database_connection", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 Else
                     Me.m_ExObj = .ErrorException
                 End If
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack(strSQLSection, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack(strSQLSection, CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 Else
                     Me.m_ExObj = .ErrorException
                 End If
 
                 '-- Get the connection database type
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack("connection_type", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack("connection_type", CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
                     clnNode = Me.m_XMLList.SearchNodeBySearchedList(clsSearch)
@@ -1055,11 +1055,11 @@ Public Class TWinPrint
         Try
             '--
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If .ErrorException Is Nothing Then
-                    csnSearch = .InsertAtBack(strReportPart, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                               CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack(strReportPart, CListEnum.SearchByWhichItem.KeySearch, _
+                                               CListEnum.SearchResultOption.Equal)
                 End If
                 If .ErrorException Is Nothing Then
                     clnNode = Me.m_XMLList.SearchNodeBySearchedList(clsSearch)
@@ -2197,8 +2197,8 @@ Public Class TWinPrint
             If Not Me.m_ControlBreak Is Nothing Then
                 '-- Reset Show field needs to be opposite value
                 With clsSearch
-                    csnSearch = .InsertAtBack(strFieldName, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                                CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack(strFieldName, CListEnum.SearchByWhichItem.KeySearch, _
+                                                CListEnum.SearchResultOption.Equal)
                     Me.m_ExObj = .ErrorException
                     If Not .ErrorException Is Nothing Then
                         Throw .ErrorException
@@ -2500,30 +2500,30 @@ Public Class TWinPrint
             cFindNode = Nothing
 
             With clsSearch
-                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                          CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
+                                          CListEnum.SearchResultOption.Equal)
                 Me.m_ExObj = .ErrorException
                 If Not .ErrorException Is Nothing Then
                     Throw .ErrorException
                 End If
 
-                csnSearch = .InsertAtBack("report_control_break", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                              CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack("report_control_break", CListEnum.SearchByWhichItem.KeySearch, _
+                                              CListEnum.SearchResultOption.Equal)
                 Me.m_ExObj = .ErrorException
                 If Not .ErrorException Is Nothing Then
                     Throw .ErrorException
                 End If
 
-                csnSearch = .InsertAtBack(strCellID, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                          CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(strCellID, CListEnum.SearchByWhichItem.KeySearch, _
+                                          CListEnum.SearchResultOption.Equal)
                 Me.m_ExObj = .ErrorException
                 If Not .ErrorException Is Nothing Then
                     Throw .ErrorException
                 End If
 
                 If strBreakField IsNot Nothing Then
-                    csnSearch = .InsertAtBack(strBreakField, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                              CListEnum.SearchResultOption.FirstOccurrence)
+                    csnSearch = .InsertAtBack(strBreakField, CListEnum.SearchByWhichItem.KeySearch, _
+                                              CListEnum.SearchResultOption.Equal)
                     Me.m_ExObj = .ErrorException
                     If Not .ErrorException Is Nothing Then
                         Throw .ErrorException
@@ -2979,8 +2979,8 @@ Public Class TWinPrint
             If Not Me.m_ControlBreak Is Nothing Then
                 With clsSearch
                     csnSearch = .InsertAtBack(strFieldName, _
-                                    CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                    CListEnum.SearchResultOption.FirstOccurrence)
+                                    CListEnum.SearchByWhichItem.KeySearch, _
+                                    CListEnum.SearchResultOption.Equal)
                     Me.m_ExObj = .ErrorException
                     If .ErrorException IsNot Nothing Then
                         Throw .ErrorException
@@ -2988,8 +2988,8 @@ Public Class TWinPrint
                     '--
                     If strBKValue IsNot Nothing Then
                         csnSearch = .InsertAtBack(strBKValue, _
-                                        CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                        CListEnum.SearchResultOption.FirstOccurrence)
+                                        CListEnum.SearchByWhichItem.KeySearch, _
+                                        CListEnum.SearchResultOption.Equal)
                         Me.m_ExObj = .ErrorException
                         If .ErrorException IsNot Nothing Then
                             Throw .ErrorException
@@ -4125,20 +4125,20 @@ Public Class TWinPrint
 
             '--
             With clsSearch
-                csnSearch = .InsertAtBack(CNode.KeyValue, CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                           CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack(CNode.KeyValue, CListEnum.SearchByWhichItem.KeySearch, _
+                                           CListEnum.SearchResultOption.Equal)
                 If Not .ErrorException Is Nothing Then
                     Exit Sub
                 End If
                 csnSearch = .InsertAtBack("report_configuration", _
-                               CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                CListEnum.SearchResultOption.FirstOccurrence)
+                               CListEnum.SearchByWhichItem.KeySearch, _
+                                CListEnum.SearchResultOption.Equal)
                 If Not .ErrorException Is Nothing Then
                     Exit Sub
                 End If
                 '--
-                csnSearch = .InsertAtBack("default_font", CListEnum.SearchByWhichItem.SearchByKeyValue, _
-                                                CListEnum.SearchResultOption.FirstOccurrence)
+                csnSearch = .InsertAtBack("default_font", CListEnum.SearchByWhichItem.KeySearch, _
+                                                CListEnum.SearchResultOption.Equal)
 
 
                 If Not .ErrorException Is Nothing Then
