@@ -542,6 +542,7 @@ Public Class CList
         Catch ex As Exception
             mExcept = ex
         End Try
+        Succeeded = blnFound
     End Sub
 
     '//////////////////////////////////////////////////////////////////////////////////////

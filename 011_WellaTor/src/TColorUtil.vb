@@ -109,19 +109,19 @@ ErrorHandler:
 
             Dim intA As Integer = CType(System.ComponentModel.TypeDescriptor.GetConverter(
                                     GetType(System.Drawing.Color)).
-                                    ConvertFromString(strColorNameTemp1), System.Drawing.Color).ToArgb
+                                    ConvertFromString(strColorNameTemp1), System.Drawing.Color).A
             objColor2 = CType(System.ComponentModel.TypeDescriptor.GetConverter(
                                     GetType(System.Drawing.Color)).
                                     ConvertFromString(strColorNameTemp2), System.Drawing.Color)
-            Dim intR As Integer = objColor2.ToArgb
+            Dim intR As Integer = objColor2.R
             objColor3 = CType(System.ComponentModel.TypeDescriptor.GetConverter(
                                     GetType(System.Drawing.Color)).
                                     ConvertFromString(strColorNameTemp3), System.Drawing.Color)
-            Dim intG As Integer = objColor3.ToArgb
+            Dim intG As Integer = objColor3.G
             objColor4 = CType(System.ComponentModel.TypeDescriptor.GetConverter(
                                     GetType(System.Drawing.Color)).
                                     ConvertFromString(strColorNameTemp4), System.Drawing.Color)
-            Dim intB As Integer = objColor4.ToArgb
+            Dim intB As Integer = objColor4.B
             objColor1 = Color.FromArgb(intA, intR, intG, intB)
         Catch ExceptionError As Exception
             Try
