@@ -1,11 +1,10 @@
 Imports Xunit
+Imports TranscendSQLReport
 
 Public Class LangCodeTests
     Private Shared Function Mapped(ByVal strCode As String) As String
-        Dim t As Type = GetType(TranscendSQLReport.frmMain).Assembly.GetType("TranscendSQLReport.TranscendSQL")
-        Dim args As Object() = {strCode}
-        t.GetMethod("DetermineLangCode").Invoke(Nothing, args)
-        Return CStr(args(0))
+        TranscendSQL.DetermineLangCode(strCode)
+        Return strCode
     End Function
 
     <Fact>
@@ -14,5 +13,11 @@ Public Class LangCodeTests
         Assert.Equal("zh-CHT", Mapped("zh-TW"))
         Assert.Equal("zh-SG", Mapped("zh-SG"))
         Assert.Equal("en-US", Mapped("ja-JP"))
+        ' A one-letter code cannot be mapped: the error is shown and the code is kept.
+        Using box As New BoxCatcher
+            Assert.Equal("d", Mapped("d"))
+            Assert.Single(box.Shown)
+            Assert.Contains("GetGeneralSystemInfo", box.Shown(0))
+        End Using
     End Sub
 End Class
