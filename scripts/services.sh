@@ -17,7 +17,7 @@ PGBIN=$(ls -d /usr/lib/postgresql/*/bin | sort -V | tail -n 1)
 export TRPT_PG_PORT=${TRPT_PG_PORT:-5432}
 while (echo > /dev/tcp/127.0.0.1/$TRPT_PG_PORT) 2>/dev/null; do TRPT_PG_PORT=$((TRPT_PG_PORT + 1)); done
 PGDIR=$(mktemp -d); chown postgres:postgres "$PGDIR"
-runuser -u postgres -- "$PGBIN/initdb" -D "$PGDIR/data" -A trust -U postgres >/dev/null
+runuser -u postgres -- "$PGBIN/initdb" -D "$PGDIR/data" --auth-local=trust --auth-host=scram-sha-256 -U postgres >/dev/null
 runuser -u postgres -- "$PGBIN/pg_ctl" -D "$PGDIR/data" -l "$PGDIR/log" -w \
   -o "-k $PGDIR -p $TRPT_PG_PORT -c listen_addresses=127.0.0.1" start >/dev/null
 psql -q -h "$PGDIR" -p "$TRPT_PG_PORT" -U postgres -c "CREATE ROLE rpt LOGIN PASSWORD 'rptpw'" -c "CREATE DATABASE rptdb OWNER rpt"
