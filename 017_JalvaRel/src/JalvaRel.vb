@@ -188,6 +188,7 @@ Public Class JalvaRel
                 .PrintingPreviewDialog = m_pvd
                 .PrintingPreview = m_PrintPreView
                 .WinPrintStart()
+                If m_ExObj Is Nothing Then m_ExObj = .ErrorException
             End With
         Catch ex As Exception
             ' If an earlier step already recorded an error, this one is neither logged nor

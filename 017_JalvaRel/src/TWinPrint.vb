@@ -1786,8 +1786,9 @@ Public Class TWinPrint
     '--
     Private Function DetermineTextAlignment(ByVal emuJustify As TRPTCellEnum.CellJustify) As StringFormat
         ' Row variants align like their plain counterparts. Any other value keeps
-        ' StringFormat's default alignment, Near.
-        Dim strFmt As New StringFormat()
+        ' StringFormat's default alignment, Near. NoClip: Mono's print graphics place text
+        ' apart from its clip rectangle, which would hide every text drawn in a rectangle.
+        Dim strFmt As New StringFormat(StringFormatFlags.NoClip)
         Try
             Select Case emuJustify
                 Case TRPTCellEnum.CellJustify.Left, TRPTCellEnum.CellJustify.RowLeft
@@ -1946,8 +1947,7 @@ Public Class TWinPrint
                     strVal = Me.DetermineOutputPattern(strVal, .CellContentPattern)
                 End If
 
-                ' Drawn inside PRect, so the text wraps at its width and is clipped to its
-                ' height.
+                ' Drawn inside PRect, so the text wraps at its width.
                 e.DrawString(strVal, pf, br, PRect, strFmt)
             End With
         Catch ex As Exception
@@ -3800,8 +3800,10 @@ Public Class TWinPrint
                 End If
 
                 ' Tables(0) is the main query, loaded first in BeginPrint. With an empty table
-                ' Count - 1 is -1, so the loop ends after its first pass.
+                ' Count - 1 is -1, so the loop ends after its first pass. After the last row the
+                ' totals follow on this page, even when it is full.
                 If Me.m_CurrentMainSQLRow >= CType(Me.m_MainDataSet.Tables(0).Rows.Count - 1, Integer) Then
+                    blnBK = False
                     Exit Sub
                 Else
                     ' The index advances before the page-full exit below, so the next page
