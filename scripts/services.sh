@@ -26,7 +26,8 @@ export TRPT_ODBC="Driver={PostgreSQL Unicode};Server=127.0.0.1;Port=$TRPT_PG_POR
 
 # CUPS and the PDF printer
 CUPS_STARTED=""
-if ! pgrep -x cupsd >/dev/null; then /usr/sbin/cupsd; CUPS_STARTED=1; sleep 1; fi
+if ! pgrep -x cupsd >/dev/null; then /usr/sbin/cupsd; CUPS_STARTED=1; fi
+for i in $(seq 50); do lpstat -r >/dev/null 2>&1 && break; sleep 0.2; done
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -m lsb/usr/cups-pdf/CUPS-PDF_opt.ppd -E
 lpadmin -d PDF
 export TRPT_PDF_DIR=$HOME/PDF
