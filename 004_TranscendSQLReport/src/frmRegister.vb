@@ -61,7 +61,7 @@ Public Class frmRegister
     End Sub
 
 
-    Private Sub GetRegNameAndSerialNo()
+    Friend Shared Sub GetRegNameAndSerialNo()
         Dim intRegErr As Integer
         Dim varSerialNo As Object
 
