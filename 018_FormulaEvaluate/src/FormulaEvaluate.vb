@@ -34,7 +34,6 @@ Public Class FormulaEvaluate
         Set(ByVal Value As String)
             Dim objValue As Object
             m_ExObj = Nothing
-            m_Result = 0
             m_FormulaExpression = If(Value, "").Trim
             Try
                 ' DataTable.Compute reads numbers with "." only, so the culture's decimal
@@ -46,7 +45,6 @@ Public Class FormulaEvaluate
                 objValue = New DataTable().Compute(strExpr, Nothing)
                 m_Result = Convert.ToDouble(objValue, CultureInfo.InvariantCulture)
                 If Double.IsNaN(m_Result) OrElse Double.IsInfinity(m_Result) Then
-                    m_Result = 0
                     Throw New ArithmeticException("The formula """ & m_FormulaExpression & """ has no finite value.")
                 End If
             Catch ex As System.Exception
