@@ -5,6 +5,7 @@ Public Class RegistryUtilityClass
     Public Shared Sub WriteRegistry(ByVal ParentKey As Microsoft.Win32.RegistryKey, ByVal SubKey As String, ByVal ValueName As String, _
         ByVal Value As Object, ByRef intRtn As Integer)
 
+        Dim tmpSubKey As RegistryKey = Nothing
         Try
             '
             '1. Initial
@@ -15,7 +16,7 @@ Public Class RegistryUtilityClass
             '2. Open SubKey;
             '   if it is not existed then create it
             '
-            Dim tmpSubKey As RegistryKey = ParentKey.OpenSubKey(SubKey, True)
+            tmpSubKey = ParentKey.OpenSubKey(SubKey, True)
             ' OpenSubKey returns Nothing for a missing key, so the key is created and then
             ' written in the same call.
             If tmpSubKey Is Nothing Then
@@ -33,6 +34,8 @@ Public Class RegistryUtilityClass
             ' Every failure, including a Nothing ParentKey or denied access, is reported as -1
             ' and never rethrown.
             intRtn = -1
+        Finally
+            If tmpSubKey IsNot Nothing Then tmpSubKey.Close()
         End Try
     End Sub
 
@@ -60,6 +63,7 @@ Public Class RegistryUtilityClass
             '3. Read Value
             '
             Value = tmpSubKey.GetValue(ValueName)
+            tmpSubKey.Close()
 
 
         Catch e As Exception

@@ -130,13 +130,15 @@ Friend Module TranscendSQL
 
                ' Get language code from window registry.
                ' If no language code is found there, then
-               ' use default language code en-US
+               ' use the current culture, or default language code en-US
+               ' when the culture has no name
                '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
                CommonUtil.LangCultureClass.GetLangCulture(Microsoft.Win32.Registry.LocalMachine, gcstrAppRegistySection, gcstrLangKey, gstrLangCode)
                ' Only this fallback passes through DetermineLangCode; a code read from the
                ' registry is used exactly as stored.
                If gstrLangCode = "" Then
                    gstrLangCode = "en-US"
+                   If gstrCultureName <> "" Then gstrLangCode = gstrCultureName
                    DetermineLangCode(gstrLangCode)
                End If
 

@@ -495,6 +495,8 @@ Public Class CList
         Dim prevNode As CListNode
         Dim blnFound As Boolean = False
         Dim foundNode As CListNode
+        Dim chainNode As CListNode
+        Dim blnInChain As Boolean = False
 
         Try
             SyncLock Me
@@ -503,9 +505,13 @@ Public Class CList
                     ' Only the first node that matches is removed.
                     foundNode = StartUpNode
                     ' prevNode is the predecessor counted from StartUpNode. It is Nothing when
-                    ' StartUpNode itself matches.
+                    ' StartUpNode itself matches, so the real predecessor is then looked up from
+                    ' the head (it stays Nothing for the head or a node outside the top-level chain).
                     SearchNodeRoutine(ByItem, SearchResult, ItemValue, foundNode, prevNode, blnFound)
                     If (blnFound) Then
+                        If (prevNode Is Nothing) Then
+                            FindOutCurrentNode(foundNode, chainNode, prevNode, blnInChain)
+                        End If
                         If (prevNode IsNot Nothing) Then
                             prevNode.NextNode = foundNode.NextNode
                         End If

@@ -84,6 +84,8 @@ Public Class CSearchList
          mHeadNode = value
          If mHeadNode Is Nothing = False Then
             FindLastNode()
+         Else
+            mLastNode = Nothing
          End If
       End Set
    End Property
@@ -411,6 +413,8 @@ Public Class CSearchList
       Dim PrevNode As CSearchNode
       Dim blnFound As Boolean
       Dim CheckNode As CSearchNode
+      Dim ChainNode As CSearchNode = Nothing
+      Dim blnInChain As Boolean
       PrevNode = Nothing
 
       mExcept = Nothing
@@ -423,7 +427,10 @@ Public Class CSearchList
                SearchNodeRoutine(ItemValue, SearchResult, CheckNode, PrevNode, blnFound)
                If blnFound Then
                   ' PrevNode is counted from StartUpNode, so it is Nothing when the match is
-                  ' StartUpNode itself.
+                  ' StartUpNode itself. The real predecessor is then looked up from the head.
+                  If PrevNode Is Nothing Then
+                     FindOutCurrentNode(CheckNode, ChainNode, PrevNode, blnInChain)
+                  End If
                   If PrevNode Is Nothing = False Then
                      PrevNode.NextNode = CheckNode.NextNode
                   End If

@@ -130,18 +130,18 @@ ErrorHandler:
                 objColor4 = CType(System.ComponentModel.TypeDescriptor.GetConverter(
                                         GetType(System.Drawing.Color)).
                                         ConvertFromString(strColorNameTemp1), System.Drawing.Color)
-                Dim intA As Integer = objColor4.ToArgb
+                Dim intA As Integer = objColor4.A
                 objColor3 = CType(System.ComponentModel.TypeDescriptor.GetConverter(
                                         GetType(System.Drawing.Color)).
                                         ConvertFromString(strColorNameTemp1), System.Drawing.Color)
-                Dim intR As Integer = objColor3.ToArgb
+                Dim intR As Integer = objColor3.R
                 objColor2 = CType(System.ComponentModel.TypeDescriptor.GetConverter(
                                         GetType(System.Drawing.Color)).
                                         ConvertFromString(strColorNameTemp1), System.Drawing.Color)
-                Dim intG As Integer = objColor2.ToArgb
+                Dim intG As Integer = objColor2.G
                 Dim intB As Integer = CType(System.ComponentModel.TypeDescriptor.GetConverter(
                                     GetType(System.Drawing.Color)).
-                                    ConvertFromString(strColorNameTemp1), System.Drawing.Color).ToArgb
+                                    ConvertFromString(strColorNameTemp1), System.Drawing.Color).B
                 objColor1 = Color.FromArgb(intA, intR, intG, intB)
             Catch
             End Try

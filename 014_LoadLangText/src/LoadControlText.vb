@@ -419,7 +419,7 @@ Public Class LoadControlText : Implements IDisposable
             End If
         Catch ex
             If m_ExObj Is Nothing Then
-                m_ExObj = Nothing
+                m_ExObj = ex
             End If
         End Try
     End Sub

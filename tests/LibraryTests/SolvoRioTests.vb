@@ -114,6 +114,40 @@ Public Class SolvoRioTests
         Assert.Equal("7", Walk(lst.HeaderNode))
     End Sub
 
+    ' A start node that is not the head and matches itself: the real predecessor is relinked, and
+    ' removing the tail leaves a tail behind. Fails until 009's mend: the disposed node stays linked
+    ' and the tail is lost, so the next InsertAtBack wipes the list.
+    <Fact>
+    Public Sub RemoveSearchNodeFromMatchingStartNodeRelinksPredecessor()
+        Dim lst As New CList, ok As Boolean
+        Dim b As CListNode = Nothing, d As CListNode = Nothing
+        For Each v As String In New String() {"a", "b", "c", "d"}
+            Dim n As CListNode = lst.InsertAtBack(v)
+            If v = "b" Then b = n
+            If v = "d" Then d = n
+        Next
+        lst.RemoveSearchNode(SearchByWhichItem.DataSearch, SearchResultNode.Equal, "b", b, ok)
+        Assert.True(ok)
+        Assert.Equal("acd", Walk(lst.HeaderNode))
+        lst.RemoveSearchNode(SearchByWhichItem.DataSearch, SearchResultNode.Equal, "d", d, ok)
+        Assert.True(ok)
+        lst.InsertAtBack("e")
+        Assert.Equal("ace", Walk(lst.HeaderNode))
+
+        Dim sl As New CSearchList
+        sl.InsertAtBack("a")
+        Dim sb As CSearchNode = sl.InsertAtBack("b")
+        sl.InsertAtBack("c")
+        Dim sd As CSearchNode = sl.InsertAtBack("d")
+        sl.RemoveSearchNode(SearchResultOption.Equal, "b", sb, ok)
+        Assert.True(ok)
+        sl.RemoveSearchNode(SearchResultOption.Equal, "d", sd, ok)
+        Assert.True(ok)
+        Assert.Equal("c", CStr(sl.LastNode.SearchValue))
+        Assert.Equal("a", CStr(sl.HeaderNode.SearchValue))
+        Assert.Same(sl.LastNode, sl.HeaderNode.NextNode)
+    End Sub
+
     <Fact>
     Public Sub SearchListInsertSearchAndRemove()
         Dim sl As New CSearchList
