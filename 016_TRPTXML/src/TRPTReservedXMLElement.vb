@@ -39,7 +39,7 @@ Public Class TRPTReservedXMLElement
     '<summary>
     'array containing all element have attribute 
     '</summary>
-    Private m_ElementWithAttr() As String = New String() {"report", "sub_sql", "cell"}
+    Private m_ElementWithAttr() As String = New String() {"report", "subsql", "cell"}
     '<summary>
     'array containing root element
     '</summary>

@@ -300,6 +300,8 @@ Public Class TRPTXMLReader
         Dim SearchList As CSearchList
         Dim CurNode As CListNode 'used to hold the object of the current inserted node
         Dim ChildNode As CListNode 'used to hold the object of the child node
+        Dim LevelNode As CListNode 'used to walk the nodes of one level in searching
+        Dim SearchNode As CSearchNode 'used to walk the search list
         Dim xmlAttributes As Hashtable 'to store the attribute
         Dim elementCount As Integer 'used to count the number of element level
         Dim tempelementCount As Integer 'used to copy the last element count
@@ -465,7 +467,20 @@ Public Class TRPTXMLReader
 
 
                                         'search node as latest node in list from list
-                                        ChildNode = m_XMLList.SearchNodeBySearchedList(SearchList)
+                                        'take the last node with the key at each level, which is the
+                                        'open element, so a repeated key does not lead to an earlier sibling
+                                        LevelNode = m_XMLList.HeaderNode
+                                        SearchNode = SearchList.HeaderNode
+                                        Do While SearchNode IsNot Nothing
+                                            ChildNode = Nothing
+                                            Do While LevelNode IsNot Nothing
+                                                If SearchNode.SearchValue.CompareTo(LevelNode.KeyValue) = 0 Then ChildNode = LevelNode
+                                                LevelNode = LevelNode.NextNode
+                                            Loop
+                                            If ChildNode Is Nothing Then Exit Do
+                                            LevelNode = ChildNode.FirstChildNode
+                                            SearchNode = SearchNode.NextNode
+                                        Loop
 
                                         If m_XMLList.ErrorException Is Nothing Then
 
@@ -525,7 +540,7 @@ Public Class TRPTXMLReader
 
                                 End If
 
-                            Case XmlNodeType.Text
+                            Case XmlNodeType.Text, XmlNodeType.CDATA
                                 'reading text or data of element
 
                                 If CurNode IsNot Nothing Then

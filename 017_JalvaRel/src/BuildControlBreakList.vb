@@ -170,13 +170,15 @@ Public Class BuildControlBreakList
 
         Try
 
-            ' Recursive. The text before the first comma is taken whole as one field, and the rest
-            ' is parsed again. Example: "a, b desc" adds "a", then "b desc" adds "b".
+            ' Recursive. The text before the first comma is one field, and the rest is parsed
+            ' again. Example: "a desc, b desc" adds "a", then "b desc" adds "b".
             intIdx = strVal.IndexOf(",")
             ' A comma at index 0 is not treated as a separator; that text falls through to the
             ' space check.
             If intIdx > 0 Then
-                strField = strVal.Substring(0, intIdx)
+                strField = strVal.Substring(0, intIdx).Trim
+                ' As for the last item below, a trailing "asc" or "desc" is dropped.
+                If strField.IndexOf(" ") > 0 Then strField = strField.Substring(0, strField.IndexOf(" "))
                 AddControlBreakList(strField)
                 If intIdx + 1 <= (strVal.Length - 1) Then
                     strVal = strVal.Substring(intIdx + 1).Trim

@@ -105,12 +105,15 @@ Public Class BuildReportTotalBreakList
                 .HeaderNode = refNode
                 ''DF 210 13 FEB 2005
                 objTOtBreakNode = .InsertAtBack("0", strKey, Nothing)
+                ' A group without children gets its first child here, so the new head goes back
+                ' to the caller's FirstChildNode.
+                refNode = .HeaderNode
 
 
-                ' This also sets m_ExObj back to Nothing when the insert succeeds, so
-                ' ErrorException reflects the latest step here, not the first failure.
-                m_ExObj = .ErrorException
-                If m_ExObj Is Nothing Then
+                ' Only a failure is recorded, so a later group's success does not reset an
+                ' earlier group's error.
+                If m_ExObj Is Nothing Then m_ExObj = .ErrorException
+                If .ErrorException Is Nothing Then
                     ' With no control break list only the total_value_figure node is added. The
                     ' loop stops at the first insert error.
                     If Not m_TotalBreakList Is Nothing Then
@@ -122,8 +125,8 @@ Public Class BuildReportTotalBreakList
 
                             objTOtBreakNode = .InsertAtBack("0", strKey, Nothing)
 
-                            m_ExObj = .ErrorException
-                            If Not m_ExObj Is Nothing Then Exit Do
+                            If m_ExObj Is Nothing Then m_ExObj = .ErrorException
+                            If Not .ErrorException Is Nothing Then Exit Do
                             m_varFromList = m_varFromList.NextNode
                         Loop
                     End If
@@ -166,19 +169,20 @@ Public Class BuildReportTotalBreakList
             m_Child = clDetailCell.FirstChildNode
             Do Until m_Child Is Nothing
                 objFindNode = objSearchList.InsertAtBack(m_Child.KeyValue, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
-                m_ExObj = objSearchList.ErrorException
+                ' Only the first failure is kept, so a success here does not reset it.
+                If m_ExObj Is Nothing Then m_ExObj = objSearchList.ErrorException
                 If objSearchList.ErrorException Is Nothing Then
                     objChildNode = TempCollection.SearchNodeBySearchedList(objSearchList)
-                    m_ExObj = TempCollection.ErrorException
+                    If m_ExObj Is Nothing Then m_ExObj = TempCollection.ErrorException
                     If TempCollection.ErrorException Is Nothing Then
                         If objChildNode Is Nothing Then
                             objChildNode = TempCollection.InsertAtBack(m_Child.DataValue, m_Child.KeyValue, m_Child.AttributeValue)
-                            m_ExObj = TempCollection.ErrorException
-                            If Not m_ExObj Is Nothing Then Throw m_ExObj
+                            If m_ExObj Is Nothing Then m_ExObj = TempCollection.ErrorException
+                            If Not TempCollection.ErrorException Is Nothing Then Throw TempCollection.ErrorException
                             objChildNode.FirstChildNode = m_Child.FirstChildNode
                         End If
                     Else
-                        Throw m_ExObj
+                        Throw TempCollection.ErrorException
                     End If
                 End If
                 objSearchList.Dispose()

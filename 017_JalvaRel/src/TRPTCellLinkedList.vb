@@ -413,6 +413,10 @@ Public Class TRPTCellLinkedList
                     ' variable stays where it was even though it is passed ByRef.
                     SearchNodeRoutine(ByItem, SearchResult, ItemValue, CurrentNode, PrevNode, Flag)
 
+                    ' A match at a StartUpNode other than the head comes back without PrevNode, so
+                    ' the real predecessor is found from the head.
+                    If Flag = True And PrevNode Is Nothing Then FindOutCurrentNode(CurrentNode, CurrentNode, PrevNode, Flag)
+
                     If Flag = True Then
 
                         If Not PrevNode Is Nothing Then

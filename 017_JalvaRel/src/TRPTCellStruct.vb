@@ -292,7 +292,7 @@ Public Class TRPTCellStruct
 				Return m_ContentValue 
 			End Get
 			Set
-				m_ContentValue = Value.Trim() 
+				If Value IsNot Nothing Then m_ContentValue = Value.Trim() 
 			End Set
 		End Property 
 
@@ -343,7 +343,7 @@ Public Class TRPTCellStruct
 				Return m_ContentPattern 
 			End Get
 			Set
-				m_ContentPattern = Value.Trim() 
+				If Value IsNot Nothing Then m_ContentPattern = Value.Trim() 
 			End Set
 		End Property 
 
@@ -541,6 +541,7 @@ Public Class TRPTCellStruct
 		''' </summary>
 		Public Sub CopyFrom(ByVal CellStruct As TRPTCellStruct) 
 			Dim objCellStruct As TRPTCellStruct 
+			Dim objOldImage As System.Drawing.Image = m_ContentImage 
 			Try
 				If CellStruct IsNot Nothing Then
 					objCellStruct = CellStruct 
@@ -582,11 +583,14 @@ Public Class TRPTCellStruct
 					End If
 					m_IncrementLine = objCellStruct.IncrementLine 
 					m_blnIncrementLine = objCellStruct.NeedIncrementLine 
+					m_blnShowBreak = objCellStruct.ShowBreakValue 
 					
 					objCellStruct = Nothing 
 				Else 
 					InitialProperty_Value() 
 				End If 
+				' The image held before is this cell's own copy, so it is released once replaced.
+				If objOldImage IsNot Nothing AndAlso objOldImage IsNot m_ContentImage Then objOldImage.Dispose() 
 			Catch exError As Exception
 				' Reported only when no earlier error is stored, matching the property setters.
 				If m_ExObj Is nothing then
@@ -597,8 +601,9 @@ Public Class TRPTCellStruct
 		
 		Public Sub Dispose() Implements IDisposable.Dispose
 			Try
-				' Only the image reference is released. All other fields keep their values.
+				' Only the image is released. All other fields keep their values.
 				If m_ContentImage IsNot Nothing then
+					m_ContentImage.Dispose()
 					m_ContentImage = Nothing
 				End If
 			Catch

@@ -42,7 +42,7 @@ Public Class RuleTests
         Dim keys As New List(Of String)
         Dim n = bld.ControlBreakList.HeaderNode
         While n IsNot Nothing : keys.Add(CStr(n.KeyValue)) : n = n.NextNode : End While
-        Assert.Equal({"mainsql.qty", "mainsql.t.item desc", "mainsql.grp"}, keys.ToArray())
+        Assert.Equal({"mainsql.qty", "mainsql.t.item", "mainsql.grp"}, keys.ToArray())
     End Sub
 
     Private Shared Function Find(ByVal lst As CList, ByVal strPath As String) As CListNode
