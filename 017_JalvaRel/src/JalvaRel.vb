@@ -47,6 +47,11 @@ Public Class JalvaRel
         m_ExObj = Nothing
 
         Try
+            ' The list of an earlier load is released before the new load replaces it.
+            If m_XMLList IsNot Nothing Then
+                m_XMLList.Dispose()
+                m_XMLList = Nothing
+            End If
             objRdr = New TRPTXML.TRPTXMLReader(m_XMLSource, m_blnShowErrOnScreen, m_ErrLogFile)
             With objRdr
                 m_XMLList = .GetXMLContent()
@@ -59,8 +64,9 @@ Public Class JalvaRel
             End If
         Catch ex As Exception
             ' Prefer the reader's own recorded exception over the one caught here, so
-            ' ErrorException holds the original cause.
-            If objRdr.ErrorException Is Nothing Then
+            ' ErrorException holds the original cause. Without a reader, as when its
+            ' constructor threw, the exception caught here is the cause.
+            If objRdr Is Nothing OrElse objRdr.ErrorException Is Nothing Then
                 ClassErrorHandle(ex, "EstablishXMLReader")
             Else
                 ' The first recorded error wins; later errors never overwrite m_ExObj.
@@ -96,9 +102,10 @@ Public Class JalvaRel
                     srchNode = .InsertAtBack("output_media", CListEnum.SearchByWhichItem.KeySearch)
                     objNode = m_XMLList.SearchNodeBySearchedList(objSL)
                     ' When the list recorded a search error, the result stays "", which
-                    ' matches no print routine, so that report is skipped.
+                    ' matches no print routine, so that report is skipped and the error is
+                    ' kept in ErrorException.
                     If Not (m_XMLList.ErrorException Is Nothing) Then
-                        ' Do nothing
+                        If m_ExObj Is Nothing Then m_ExObj = m_XMLList.ErrorException
                     Else
                         If Not objNode Is Nothing Then strResult = CStr(objNode.DataValue)
                     End If
@@ -335,7 +342,7 @@ Public Class JalvaRel
     End Property
 
     ''' <summary>
-    ''' Returns the list held by this object, which Dispose releases.
+    ''' Returns the list held by this object, which Dispose or a new XMLSource releases.
     ''' </summary>
     Public ReadOnly Property XMLLinkedList() As CList
         Get

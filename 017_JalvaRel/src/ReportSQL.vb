@@ -90,6 +90,8 @@ Public Class ReportSQL
         Dim enumDB As DBCnnOpt
         Dim lngRecEff As Integer
         Try
+            ' Cleared for each call, so an earlier call's failure is not reported for this one.
+            m_ExObj = Nothing
 
             enumDB = DetermineDBConnectionType(strDBType)
             With tmpDataLayer
@@ -114,8 +116,8 @@ Public Class ReportSQL
             End With
 
         Catch ex As System.Exception
-            ' Once m_ExObj is set it stays set, so only the first exception is logged or shown and
-            ' later ones are ignored.
+            ' Once m_ExObj is set it stays set for the rest of this call, so only the first
+            ' exception is logged or shown and later ones are ignored.
             If m_ExObj Is Nothing Then ClassErrorHandle(ex, "GetSQLDataSet")
             Try
                 ' On any failure the caller's DataSet is cleared, disposed and, through ByRef, set

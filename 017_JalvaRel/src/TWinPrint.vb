@@ -259,7 +259,6 @@ Public Class TWinPrint
         Dim clnNode As CListNode = Nothing
         Dim strCompare As String = "column"
         Try
-            Me.m_CALLANIXEncrypted = False
             With clsSearch
                 csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
                                            CListEnum.SearchResultOption.Equal)
@@ -923,7 +922,7 @@ Public Class TWinPrint
                 '-- Setup Total Break List
                 .SetupTotalBreakList()
 
-                Me.m_ExObj = .ErrorException
+                If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                 If .ErrorException IsNot Nothing Then
                     Throw .ErrorException
                 End If
@@ -1505,8 +1504,9 @@ Public Class TWinPrint
             End Select
 
             ' pf is replaced, not changed, so a shared font such as m_DefaultFont keeps its
-            ' style.
+            ' style. Any other font was made for this cell alone and is released.
             newFont = New Font(pf.Name, pf.Size, CurrentStyle)
+            If pf IsNot Me.m_DefaultFont Then pf.Dispose()
             pf = newFont
         Catch ex As Exception
             If Me.m_ExObj Is Nothing Then
@@ -2111,7 +2111,7 @@ Public Class TWinPrint
                                 .NeedGetDBValue = False
                                 .DetermineFieldAndOutputValueLoop(cstCell.CellContent, False, strValue, strFieldName, "")
 
-                                Me.m_ExObj = .ErrorException
+                                If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                                 If .ErrorException IsNot Nothing Then
                                     Throw .ErrorException
                                 End If
@@ -2199,12 +2199,12 @@ Public Class TWinPrint
                 With clsSearch
                     csnSearch = .InsertAtBack(strFieldName, CListEnum.SearchByWhichItem.KeySearch, _
                                                 CListEnum.SearchResultOption.Equal)
-                    Me.m_ExObj = .ErrorException
+                    If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                     If Not .ErrorException Is Nothing Then
                         Throw .ErrorException
                     End If
                     clnNode = Me.m_ControlBreak.SearchNodeBySearchedList(clsSearch)
-                    Me.m_ExObj = Me.m_ControlBreak.ErrorException
+                    If Me.m_ExObj Is Nothing Then Me.m_ExObj = Me.m_ControlBreak.ErrorException
                     If Not Me.m_ControlBreak.ErrorException Is Nothing Then
                         Throw Me.m_ControlBreak.ErrorException
                     End If
@@ -2502,21 +2502,21 @@ Public Class TWinPrint
             With clsSearch
                 csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
                                           CListEnum.SearchResultOption.Equal)
-                Me.m_ExObj = .ErrorException
+                If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                 If Not .ErrorException Is Nothing Then
                     Throw .ErrorException
                 End If
 
                 csnSearch = .InsertAtBack("report_control_break", CListEnum.SearchByWhichItem.KeySearch, _
                                               CListEnum.SearchResultOption.Equal)
-                Me.m_ExObj = .ErrorException
+                If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                 If Not .ErrorException Is Nothing Then
                     Throw .ErrorException
                 End If
 
                 csnSearch = .InsertAtBack(strCellID, CListEnum.SearchByWhichItem.KeySearch, _
                                           CListEnum.SearchResultOption.Equal)
-                Me.m_ExObj = .ErrorException
+                If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                 If Not .ErrorException Is Nothing Then
                     Throw .ErrorException
                 End If
@@ -2524,14 +2524,14 @@ Public Class TWinPrint
                 If strBreakField IsNot Nothing Then
                     csnSearch = .InsertAtBack(strBreakField, CListEnum.SearchByWhichItem.KeySearch, _
                                               CListEnum.SearchResultOption.Equal)
-                    Me.m_ExObj = .ErrorException
+                    If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                     If Not .ErrorException Is Nothing Then
                         Throw .ErrorException
                     End If
                 End If
 
                 cFindNode = Me.m_XMLList.SearchNodeBySearchedList(clsSearch)
-                Me.m_ExObj = Me.m_XMLList.ErrorException
+                If Me.m_ExObj Is Nothing Then Me.m_ExObj = Me.m_XMLList.ErrorException
                 If Not Me.m_XMLList.ErrorException Is Nothing Then
                     Throw Me.m_XMLList.ErrorException
                 End If
@@ -2981,7 +2981,7 @@ Public Class TWinPrint
                     csnSearch = .InsertAtBack(strFieldName, _
                                     CListEnum.SearchByWhichItem.KeySearch, _
                                     CListEnum.SearchResultOption.Equal)
-                    Me.m_ExObj = .ErrorException
+                    If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                     If .ErrorException IsNot Nothing Then
                         Throw .ErrorException
                     End If
@@ -2990,14 +2990,14 @@ Public Class TWinPrint
                         csnSearch = .InsertAtBack(strBKValue, _
                                         CListEnum.SearchByWhichItem.KeySearch, _
                                         CListEnum.SearchResultOption.Equal)
-                        Me.m_ExObj = .ErrorException
+                        If Me.m_ExObj Is Nothing Then Me.m_ExObj = .ErrorException
                         If .ErrorException IsNot Nothing Then
                             Throw .ErrorException
                         End If
                     End If
 
                     cltBreak = Me.m_ControlBreak.SearchNodeBySearchedList(clsSearch)
-                    Me.m_ExObj = Me.m_ControlBreak.ErrorException
+                    If Me.m_ExObj Is Nothing Then Me.m_ExObj = Me.m_ControlBreak.ErrorException
                     If Not Me.m_ControlBreak.ErrorException Is Nothing Then
                         Throw Me.m_ControlBreak.ErrorException
                     End If
@@ -3137,7 +3137,7 @@ Public Class TWinPrint
                                 End If
                                 fm.FormulaExpression = strValue
                                 If fm.ErrorException IsNot Nothing Then
-                                    strValue = "0"
+                                    fm.FormulaExpression = "0"
                                 End If
                                 ' The sum is stored back as text. For example, "12.5" plus a
                                 ' value of "3" stores "15.5".
@@ -3172,7 +3172,7 @@ Public Class TWinPrint
                         End If
                         fm.FormulaExpression = strValue
                         If fm.ErrorException IsNot Nothing Then
-                            strValue = "0"
+                            fm.FormulaExpression = "0"
                         End If
                         cnTotalNode.DataValue = (CDbl(cnTotalNode.DataValue) + fm.Evaluate(Nothing)).ToString
                 End Select
@@ -3284,7 +3284,8 @@ Public Class TWinPrint
                     Case TRPTCellEnum.CellType.Text, TRPTCellEnum.CellType.TextWithBox
                         ' The cell font comes from font and fontsize, otherwise the report
                         ' default is used. CheckFontStyle replaces PFont with a new styled
-                        ' font and leaves the original font unchanged.
+                        ' font; the default font keeps its style, and a cell's own font is
+                        ' released.
                         If .CellContentFont IsNot Nothing Then
                             PFont = .CellContentFont
                         End If
@@ -3470,6 +3471,8 @@ Public Class TWinPrint
                 Call Me.ClassErrorHandle(ex, "PrintCell")
             End If
         Finally
+            ' Fonts made for this cell are released; the report's default font is kept.
+            If PFont IsNot Me.m_DefaultFont Then PFont.Dispose()
         End Try
     End Sub
 
@@ -4548,8 +4551,8 @@ Public Class TWinPrint
         Try
             '-- first check whether it is registered
             Call Me.CheckWhetherRegistered()
-            ' Creates the PrintDocument and wires its three event handlers, once, before the
-            ' loop.
+            ' Creates the PrintDocument and wires its three event handlers before the loop.
+            ' Each later report gets its own document at the end of the loop.
             Call Me.PerformAddHandler()
 
             If Not Me.m_XMLList Is Nothing Then
@@ -4595,7 +4598,10 @@ Public Class TWinPrint
                     '-- Move to next sibling of the root source node
                     ReportRootNode = ReportRootNode.NextNode
                     Me.m_pv = Nothing
-                    Me.m_pd = Nothing
+                    ' The next report gets a new document, and this one is disposed.
+                    If Not ReportRootNode Is Nothing Then
+                        Call Me.PerformAddHandler()
+                    End If
                 End While
             End If
         Catch ex As System.Exception

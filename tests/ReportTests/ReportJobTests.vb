@@ -91,6 +91,16 @@ Public Class ReportJobTests
     End Sub
 
     <Fact>
+    Public Sub PageFullAtLastRowPrintsItOnce()
+        ' Twelve rows fill the first page exactly; the totals then follow on that page.
+        Dim strPdf As String = Nothing
+        Assert.Null(Run(WriteXml(ReportXml("select grp, line_no, qty, price from t_sales where grp = 'C' and line_no between 1 and 12 order by grp")), "", strPdf))
+        Dim strAll = String.Join(vbLf, ReportRun.Pages(strPdf))
+        Assert.Single(Regex.Matches(strAll, "L012"))
+        Assert.Equal(2, Regex.Matches(strAll, "12 +78 +78\.00").Count)
+    End Sub
+
+    <Fact>
     Public Sub FormulaCellPrintsComputedValue()
         ' qty*price: 20*2 and 5*3, patterned with 0.00.
         Assert.Matches("L002 +20 +40\.00", AllText)
@@ -141,6 +151,33 @@ Public Class ReportJobTests
         Dim m = Regex.Match(Tool("pdfinfo", """" & strPdf & """"), "Page size: +([\d.]+) x ([\d.]+)")
         Assert.True(CDbl(m.Groups(1).Value) > CDbl(m.Groups(2).Value), m.Value)
         Assert.Contains("Beta", ReportRun.Pages(strPdf)(0))
+    End Sub
+
+    <Fact>
+    Public Sub EarlierErrorIsKeptByLaterSteps()
+        ' A report_break that is no number (read in BeginPrint) and a header text cell drawn in a
+        ' rectangle without col1 record an error; the break list setup and the detail totals that
+        ' come after it keep it.
+        Dim strXml = ReportXml("select grp, line_no, qty, price from t_sales where grp = 'B' order by grp")
+        For Each strBad In {strXml.Replace("<page_break>", "<report_break>abc</report_break><page_break>"),
+                            strXml.Replace("<cell id=""H1"" col1=""50""", "<cell id=""H1"" cellwidth=""100""")}
+            Dim strPdf As String = Nothing
+            Assert.NotNull(Run(WriteXml(strBad), "", strPdf))
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ListWithTwoReportsPrintsBoth()
+        ' The reader takes one report per file, so the second report's root is linked after the first.
+        Dim strXml = ReportXml("select grp, line_no, qty, price from t_sales where grp = 'B' order by grp")
+        Dim lst = New TRPTXML.TRPTXMLReader(WriteXml(strXml), False, "").GetXMLContent()
+        lst.HeaderNode.NextNode = New TRPTXML.TRPTXMLReader(WriteXml(strXml.Replace("T01", "T02").Replace("Test Report", "Second Report")), False, "").GetXMLContent().HeaderNode
+        Dim wp As New JalvaRel.TWinPrint(lst, False, False, "")
+        Dim pdfs = PrintPdfs(AddressOf wp.WinPrintStart, 2)
+        Assert.Null(wp.ErrorException)
+        Assert.Equal(2, pdfs.Count)
+        Assert.Contains("Test Report T01", ReportRun.Pages(pdfs(0))(0))
+        Assert.Contains("Second Report T02", ReportRun.Pages(pdfs(1))(0))
     End Sub
 
     <Fact>

@@ -106,18 +106,27 @@ Public Module ReportRun
     ''' </summary>
     Public Function Run(ByVal strFile As String, ByVal strErrLog As String, ByRef strPdf As String,
                         Optional ByVal strName As String = "", Optional ByVal strSerial As String = "") As Exception
+        Dim rpt As New JalvaRel.JalvaRel(strFile, False, False, strErrLog, strName, strSerial)
+        strPdf = PrintPdfs(AddressOf rpt.TTSQLReport).LastOrDefault()
+        Return rpt.ErrorException
+    End Function
+
+    ''' <summary>
+    ''' Runs the print and returns the new PDFs, oldest first, once the queue is empty and at least
+    ''' intCount have come (or what came within about 20 s).
+    ''' </summary>
+    Public Function PrintPdfs(ByVal print As Action, Optional ByVal intCount As Integer = 1) As List(Of String)
         Directory.CreateDirectory(PdfDir)
         Dim before As New HashSet(Of String)(Directory.GetFiles(PdfDir, "*.pdf"))
-        Dim rpt As New JalvaRel.JalvaRel(strFile, False, False, strErrLog, strName, strSerial)
-        rpt.TTSQLReport()
-        strPdf = Nothing
+        print()
+        Dim fresh As New List(Of String)
         For i = 1 To 40
             Threading.Thread.Sleep(500)
             If Tool("lpstat", "-o").Trim <> "" Then Continue For
-            Dim fresh = Directory.GetFiles(PdfDir, "*.pdf").Where(Function(f) Not before.Contains(f)).OrderBy(Function(f) File.GetLastWriteTimeUtc(f)).ToList()
-            If fresh.Count > 0 Then strPdf = fresh.Last() : Threading.Thread.Sleep(300) : Exit For
+            fresh = Directory.GetFiles(PdfDir, "*.pdf").Where(Function(f) Not before.Contains(f)).OrderBy(Function(f) File.GetLastWriteTimeUtc(f)).ToList()
+            If fresh.Count >= intCount Then Threading.Thread.Sleep(300) : Exit For
         Next
-        Return rpt.ErrorException
+        Return fresh
     End Function
 
     ''' <summary>Text of each page.</summary>
