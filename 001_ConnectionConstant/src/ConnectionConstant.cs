@@ -36,7 +36,7 @@ namespace ConnectionConstant
         public const string cstrMultiprotocolProtocol = "dbmsrpcn";
         public const string cstrAppleTalkProtocol = "dbmsadsn";
         public const string cstrVIAProtocol = "dbmsgnet";
-        public const string cstrSharedMemoryProtocol = "dbmsipcn";
+        public const string cstrSharedMemoryProtocol = "dbmslpcn";
         public const string cstrIPX_SPXProtocol = "dbmsspxn";
         public const string cstrTCP_IPProtocol = "dbmssocn";
 

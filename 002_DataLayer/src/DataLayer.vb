@@ -14,8 +14,8 @@ Imports OpenDBConnection
 ''' <summary>
 ''' Runs one stored procedure or SQL statement per call against the provider chosen by ConnectDBOpt.
 ''' A fresh connection is opened and closed inside each call. The methods report failure through
-''' LastErr (-1), LastException and ErrorSource instead of throwing. The last command and the
-''' collected parameters stay on the instance between calls.
+''' LastErr (-1), LastException and ErrorSource instead of throwing. The last command stays on
+''' the instance between calls; the collected parameters serve the next ExecSP only.
 ''' </summary>
 Public Class DataLayer
     Implements IDisposable
@@ -2394,6 +2394,14 @@ Public Class DataLayer
                 '----------------------------------------------------------------------
         End Select
 
+        ' The stored parameters served this call only, so they are not sent again with the
+        ' next procedure. The command keeps them for OutputCommandParms.
+        m_intParmsCnt = m_cintDefaultErrorVal
+        m_ar_MSSQL_Parms = Nothing
+        m_ar_OLEDB_Parms = Nothing
+        m_ar_ODBC_Parms = Nothing
+        m_ar_ORACLE_Parms = Nothing
+
     End Sub            ' end of the Sub ExecSP()
 
     '--------------------------------------------------------------------------------------------------
@@ -2440,6 +2448,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_MSSQL IsNot Nothing) Then
+                    m_cmd_MSSQL.Parameters.Clear()
+                End If
+
                 ' create the command object
                 m_cmd_MSSQL = New SqlCommand
 
@@ -2452,9 +2466,8 @@ Public Class DataLayer
                 ' add parameters
                 If (Not (m_ar_MSSQL_Parms) Is Nothing) Then
 
-                    ' The parameter arrays are not emptied after a call. Only construction resets
-                    ' them, so parameters added earlier are attached again on every later ExecSP
-                    ' with this instance.
+                    ' ExecSP empties the parameter arrays after each call, so only the parameters
+                    ' added since the previous call are attached.
                     For intIdx = LBound(m_ar_MSSQL_Parms) To UBound(m_ar_MSSQL_Parms)
 
                         ' add parameters to command
@@ -2624,6 +2637,12 @@ Public Class DataLayer
             '----------------------------------------------------------------------
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
+
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_OLEDB IsNot Nothing) Then
+                    m_cmd_OLEDB.Parameters.Clear()
+                End If
 
                 ' create the command object
                 m_cmd_OLEDB = New OleDbCommand
@@ -2798,6 +2817,12 @@ Public Class DataLayer
             '----------------------------------------------------------------------
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
+
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_ODBC IsNot Nothing) Then
+                    m_cmd_ODBC.Parameters.Clear()
+                End If
 
                 ' create the command object
                 m_cmd_ODBC = New OdbcCommand
@@ -2975,6 +3000,12 @@ Public Class DataLayer
             '----------------------------------------------------------------------
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
+
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_ORACLE IsNot Nothing) Then
+                    m_cmd_ORACLE.Parameters.Clear()
+                End If
 
                 ' create the command object
                 m_cmd_ORACLE = New OracleCommand
@@ -3235,6 +3266,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_MSSQL IsNot Nothing) Then
+                    m_cmd_MSSQL.Parameters.Clear()
+                End If
+
                 ' create the command object 
                 m_cmd_MSSQL = New SqlCommand(strSQLCmd, cnn)
 
@@ -3379,6 +3416,12 @@ Public Class DataLayer
             '----------------------------------------------------------------------
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
+
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_OLEDB IsNot Nothing) Then
+                    m_cmd_OLEDB.Parameters.Clear()
+                End If
 
                 ' create the command object 
                 m_cmd_OLEDB = New OleDbCommand(strSQLCmd, cnn)
@@ -3525,6 +3568,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_ODBC IsNot Nothing) Then
+                    m_cmd_ODBC.Parameters.Clear()
+                End If
+
                 ' create the command object 
                 m_cmd_ODBC = New OdbcCommand(strSQLCmd, cnn)
 
@@ -3670,6 +3719,12 @@ Public Class DataLayer
             '----------------------------------------------------------------------
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
+
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_ORACLE IsNot Nothing) Then
+                    m_cmd_ORACLE.Parameters.Clear()
+                End If
 
                 ' create the command object 
                 m_cmd_ORACLE = New OracleCommand(strSQLCmd, cnn)
@@ -4150,7 +4205,7 @@ Public Class DataLayer
         Dim intIdx As Integer
         Dim intParmsCnt As Integer  'variable this class uses
         Dim strStoredProcedure As String = ""
-        ' The count starts at 0, so a Nothing array skips the build and leaves the result empty.
+        ' The count starts at 0, so a Nothing array gives a call escape with no parameter list.
         intParmsCnt = 0
         blnHasOutputParms = False
 
@@ -4162,8 +4217,6 @@ Public Class DataLayer
             '----------------------------------------------------------------------
             ' First, determine if there is a return value parameter.
             If Not (m_ar_ODBC_Parms) Is Nothing Then
-                ' With no ODBC parameters stored, intParmsCnt stays 0 and the function returns an
-                ' empty string rather than a call escape.
                 intParmsCnt = ((m_ar_ODBC_Parms).Length)
                 For intIdx = LBound(m_ar_ODBC_Parms) To UBound(m_ar_ODBC_Parms)
 
@@ -4176,8 +4229,8 @@ Public Class DataLayer
                 Next
             End If
             '----------------------------------------------------------------------
-            ' Building command.
-            If (intParmsCnt > 0) Then
+            ' Building command. A procedure without parameters gives "{CALL GetOrder }".
+            If (strOrgName <> "") Then
                 '------------------------------------------------------------------------------------------
                 strStoredProcedure = "{"
 

@@ -1204,8 +1204,7 @@ Public Class OpenDBConnection
             End If
         End If
 
-        ' The check covers every step above: the first code set here, or one left from
-        ' earlier, is raised.
+        ' The check covers every step above: the first code set here is raised.
         Call CheckValidationError()
 
     End Sub
@@ -1903,6 +1902,8 @@ Public Class OpenDBConnection
 
 
         Try
+            ' Each build starts clean, so only a setting missing now is reported.
+            m_intRtn = m_cintDefaultErrorVal
 
             ' Every case except the Visual FoxPro OLE DB option and Case Else starts by
             ' calling its Valid_ routine. That routine throws before anything is appended when
@@ -2512,6 +2513,9 @@ Public Class OpenDBConnection
         End Try
 
         Try
+            ' Each open starts clean, so a code left by an earlier failed call does not block it.
+            m_intRtn = m_cintDefaultErrorVal
+
             ' Once a non-empty user-defined string has been set, it replaces the built-up
             ' string for every OpenConnection overload. The ConnectDBOpt setting and the
             ' separate fields are then ignored. The flag is set True only when a non-empty
@@ -2528,10 +2532,8 @@ Public Class OpenDBConnection
             ' The string is used here only after the code check, so an empty result still
             ' never reaches Open.
             strConnectString.Trim()
-            ' The connection is opened only while m_intRtn is still 0. Only InitializeVal sets
-            ' it back to 0, and the constructors run InitializeVal through MyClass.New.
-            ' ClassParameters and the property setters never clear it, so a code left in
-            ' m_intRtn by an earlier call also skips the open here.
+            ' The connection is opened only while m_intRtn is still 0, that is when this call
+            ' found nothing missing.
             If m_intRtn = 0 Then
                 ' The SqlClient overload does not set ConnectionTimeout separately; only the
                 ' connect timeout key in the string applies.
@@ -2591,6 +2593,9 @@ Public Class OpenDBConnection
         End Try
 
         Try
+            ' Each open starts clean, as in the SqlClient overload.
+            m_intRtn = m_cintDefaultErrorVal
+
             ' The user-defined string is checked only for emptiness. Its contents are passed
             ' to the connection as they are.
             If m_blnUserDefinedString Then
@@ -2654,6 +2659,9 @@ Public Class OpenDBConnection
         End Try
 
         Try
+            ' Each open starts clean, as in the SqlClient overload.
+            m_intRtn = m_cintDefaultErrorVal
+
             If m_blnUserDefinedString Then
                 Call Valid_UserDefinedString()
                 strConnectString = m_strUserDefinedString
@@ -2716,6 +2724,9 @@ Public Class OpenDBConnection
         End Try
 
         Try
+            ' Each open starts clean, as in the SqlClient overload.
+            m_intRtn = m_cintDefaultErrorVal
+
             If m_blnUserDefinedString Then
                 Call Valid_UserDefinedString()
                 strConnectString = m_strUserDefinedString
@@ -2726,8 +2737,7 @@ Public Class OpenDBConnection
             ' Same check as the SqlClient overload: the code, not the string, decides whether
             ' to open.
             strConnectString.Trim()
-            ' Open runs only while m_intRtn is still 0, so a code held from an earlier call
-            ' also skips it.
+            ' Open runs only while m_intRtn is still 0.
             If m_intRtn = 0 Then
                 cn = New OracleConnection
                 ' The string may come from any DBCnnOpt option, so a mismatched option reaches

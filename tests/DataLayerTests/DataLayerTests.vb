@@ -88,19 +88,25 @@ Public Class DataLayerTests
     Public Sub ExecSPCallsFunctionWithInputAndOutputParameters()
         Db("CREATE OR REPLACE FUNCTION dl_double(a integer, OUT b integer) AS $$ SELECT a * 2 $$ LANGUAGE sql")
         Dim dl As DataLayer.DataLayer = Layer()
-        dl.InputCommandParms(IntParm("a", ParameterDirection.Input, 21))
-        dl.InputCommandParms(IntParm("b", ParameterDirection.Output))
+        Dim a As OdbcParameter = IntParm("a", ParameterDirection.Input)
         Dim n As Integer
-        dl.ExecSP("dl_double", n, False)
-        Assert.Equal(0, dl.LastErr)
-        Dim b As New OdbcParameter("b", OdbcType.Int)
-        dl.OutputCommandParms(b)
-        Assert.Equal(42, CInt(b.Value))
+        ' The same instance runs the procedure again with the same input parameter object.
+        For Each intA As Integer In {21, 5}
+            a.Value = intA
+            dl.InputCommandParms(a)
+            dl.InputCommandParms(IntParm("b", ParameterDirection.Output))
+            dl.ExecSP("dl_double", n, False)
+            Assert.Equal(0, dl.LastErr)
+            Dim b As New OdbcParameter("b", OdbcType.Int)
+            dl.OutputCommandParms(b)
+            Assert.Equal(intA * 2, CInt(b.Value))
+        Next
     End Sub
 
     <Fact>
     Public Sub ExecSPFillsDataSetFromRoutineRows()
         Db("CREATE OR REPLACE FUNCTION dl_series(n integer) RETURNS TABLE (i integer) AS $$ SELECT generate_series(1, n) $$ LANGUAGE sql")
+        Db("CREATE OR REPLACE FUNCTION dl_pair() RETURNS TABLE (i integer) AS $$ SELECT generate_series(1, 2) $$ LANGUAGE sql")
         Dim dl As DataLayer.DataLayer = Layer()
         dl.InputCommandParms(New OdbcParameter() {IntParm("n", ParameterDirection.Input, 3)})
         Dim ds As DataSet = Nothing
@@ -109,6 +115,11 @@ Public Class DataLayerTests
         Assert.Equal(0, dl.LastErr)
         Assert.Equal(3, n)
         Assert.Equal(3, CInt(ds.Tables("series").Rows(2)("i")))
+        ' Then a routine without parameters on the same instance: n is not sent again.
+        dl.ExecSP("dl_pair", n, True, ds, "pair")
+        Assert.Equal(0, dl.LastErr)
+        Assert.Equal(2, n)
+        Assert.Equal(2, ds.Tables("pair").Rows.Count)
     End Sub
 
     <Fact>
@@ -177,13 +188,24 @@ Public Class DataLayerTests
             Assert.Equal(c(2), o.LastException.Message)
             Assert.Equal("OpenDBConnection", o.ErrorSource)
         Next
+        ' Once the missing value is set, the same object builds the string.
+        Dim objRetry As OpenDBConnection.OpenDBConnection = CType(cases(0)(0), OpenDBConnection.OpenDBConnection)
+        objRetry.Driver = "MySQL"
+        Assert.Equal("Driver={MySQL};Server=m1;Port=3306;Option=131072;Stmt=;Database=shop;Uid=u;Pwd=p", objRetry.BuildupConnectionString())
+        Assert.Equal(0, objRetry.LastErr)
     End Sub
 
     <Fact>
     Public Sub OdbcOptionWithPostgreSQLDriverOpensConnection()
-        ' The ODBC option sends no port key, so the port rides in the server value.
-        Dim o As OpenDBConnection.OpenDBConnection = Built(DBCnnOpt.ODBC, "PostgreSQL Unicode", PgServer, 0, "rptdb", "rpt", "rptpw")
+        ' The ODBC option sends no port key, so the port rides in the server value. The first
+        ' open has neither server nor database and fails; the same object opens once they are set.
+        Dim o As OpenDBConnection.OpenDBConnection = Built(DBCnnOpt.ODBC, "PostgreSQL Unicode", "", 0, "", "rpt", "rptpw")
         Dim cn As OdbcConnection = Nothing
+        o.OpenConnection(cn)
+        Assert.Equal(-9, o.LastErr)
+        Assert.Null(cn)
+        o.ServerName = PgServer
+        o.ConnectDB = "rptdb"
         o.OpenConnection(cn)
         Try
             Assert.Equal(0, o.LastErr)
@@ -194,6 +216,16 @@ Public Class DataLayerTests
         Finally
             If cn IsNot Nothing Then cn.Close()
         End Try
+
+        ' The same holds for a user-defined string whose open failed.
+        Dim objUser As New OpenDBConnection.OpenDBConnection(False, False, "", Cs.Replace("Pwd=rptpw", "Pwd=wrongpw"))
+        objUser.OpenConnection(cn)
+        Assert.Equal(-1, objUser.LastErr)
+        objUser.UserDefinedConnectString = Cs
+        objUser.OpenConnection(cn)
+        Assert.Equal(0, objUser.LastErr)
+        Assert.Equal(ConnectionState.Open, cn.State)
+        cn.Close()
     End Sub
 
     <Fact>
