@@ -353,29 +353,29 @@ Public Class DataLayer
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             Me.m_strDrv = Driver.ToString
 
-            Provider.Trim()
+            Provider = Provider.Trim()
             Me.m_strProvider = Provider.ToString
 
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             Me.m_strSvr = ServerName.ToString
 
-            UserID.Trim()
+            UserID = UserID.Trim()
             Me.m_strUsr = UserID.ToString
 
             UserPassword.Trim()
             Me.m_strPwd = UserPassword.ToString
 
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             Me.m_strDB = ConnectDB.ToString
 
             ' A timeout of zero or less keeps the default of 30 from InitializeVal. An omitted
@@ -395,14 +395,14 @@ Public Class DataLayer
 
             Me.m_blnEncryt = UseEncryption
 
-            Protocol.Trim()
+            Protocol = Protocol.Trim()
             Me.m_strProtocol = Protocol.ToString
 
             Me.m_blnExclusiveMode = UseExclusiveMode
 
             Me.m_intMSAccessOpenMode = OpenMode
 
-            FileExtension.Trim()
+            FileExtension = FileExtension.Trim()
             Me.m_strFileExtension = FileExtension.ToString
 
             UserDefinedConnectString.Trim()
@@ -465,29 +465,29 @@ Public Class DataLayer
             ' Assign property to the global variable
             Me.m_blnShowMSG = ShowMSG
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             Me.m_strDrv = Driver.ToString
 
-            Provider.Trim()
+            Provider = Provider.Trim()
             Me.m_strProvider = Provider.ToString
 
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             Me.m_strSvr = ServerName.ToString
 
-            UserID.Trim()
+            UserID = UserID.Trim()
             Me.m_strUsr = UserID.ToString
 
             UserPassword.Trim()
             Me.m_strPwd = UserPassword.ToString
 
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             Me.m_strDB = ConnectDB.ToString
 
             If ConnectionTimeOut > 0 Then
@@ -533,7 +533,7 @@ Public Class DataLayer
 
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
         Catch ex As Exception
@@ -581,7 +581,7 @@ Public Class DataLayer
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
@@ -804,29 +804,29 @@ Public Class DataLayer
 
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             Me.m_strDrv = Driver.ToString
 
-            Provider.Trim()
+            Provider = Provider.Trim()
             Me.m_strProvider = Provider.ToString
 
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             Me.m_strSvr = ServerName.ToString
 
-            UserID.Trim()
+            UserID = UserID.Trim()
             Me.m_strUsr = UserID.ToString
 
             UserPassword.Trim()
             Me.m_strPwd = UserPassword.ToString
 
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             Me.m_strDB = ConnectDB.ToString
 
             ' A timeout of zero or less keeps the current value.
@@ -845,14 +845,14 @@ Public Class DataLayer
 
             Me.m_blnEncryt = UseEncryption
 
-            Protocol.Trim()
+            Protocol = Protocol.Trim()
             Me.m_strProtocol = Protocol.ToString
 
             Me.m_blnExclusiveMode = UseExclusiveMode
 
             Me.m_intMSAccessOpenMode = OpenMode
 
-            FileExtension.Trim()
+            FileExtension = FileExtension.Trim()
             Me.m_strFileExtension = FileExtension.ToString
 
             UserDefinedConnectString.Trim()
@@ -911,29 +911,29 @@ Public Class DataLayer
             ' Assign property to the global variable
             Me.m_blnShowMSG = ShowMSG
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             Me.m_strDrv = Driver.ToString
 
-            Provider.Trim()
+            Provider = Provider.Trim()
             Me.m_strProvider = Provider.ToString
 
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             Me.m_strSvr = ServerName.ToString
 
-            UserID.Trim()
+            UserID = UserID.Trim()
             Me.m_strUsr = UserID.ToString
 
             UserPassword.Trim()
             Me.m_strPwd = UserPassword.ToString
 
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             Me.m_strDB = ConnectDB.ToString
 
             If ConnectionTimeOut > 0 Then
@@ -977,7 +977,7 @@ Public Class DataLayer
 
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
         Catch ex As Exception
@@ -1020,7 +1020,7 @@ Public Class DataLayer
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
@@ -1062,7 +1062,7 @@ Public Class DataLayer
         Set(ByVal Value As String)
 
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
 
             ' Assigning Nothing makes the Trim call above throw. The setter has no handler, so the
             ' exception reaches the caller.
@@ -1116,7 +1116,7 @@ Public Class DataLayer
         Set(ByVal Value As String)
 
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
 
             ' Assigning Nothing makes the Trim call above throw, and the exception reaches the
             ' caller.
@@ -1145,7 +1145,7 @@ Public Class DataLayer
         Set(ByVal Value As String)
 
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
 
             Me.m_strSvr = Value
 
@@ -1171,7 +1171,7 @@ Public Class DataLayer
 
         Set(ByVal Value As String)
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
             Me.m_strUsr = Value
 
         End Set
@@ -1221,7 +1221,7 @@ Public Class DataLayer
 
         Set(ByVal Value As String)
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
             Me.m_strDB = Value
 
         End Set
@@ -1247,7 +1247,7 @@ Public Class DataLayer
         Set(ByVal Value As String)
 
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
 
             Me.m_strProvider = Value
 
@@ -1298,7 +1298,7 @@ Public Class DataLayer
 
         Set(ByVal Value As String)
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
             Me.m_strProtocol = Value
 
         End Set
@@ -1323,7 +1323,7 @@ Public Class DataLayer
 
         Set(ByVal Value As String)
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
             Me.m_strFileExtension = Value
 
         End Set
@@ -1650,8 +1650,8 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Const cstrFunctionName As String = "InputCommandParms_MSSQL"
 
-        ' m_intParmsCnt is a single counter shared by all four provider arrays. It is both the
-        ' next free slot and the basis for resizing, whichever provider's overload is called.
+        ' m_intParmsCnt is a single counter shared by all four provider arrays. ResizeArray sets
+        ' it to the size of the array being added to, so it is then that array's next free slot.
         Try
             ' increase array
             ResizeArray(m_ar_MSSQL_Parms)
@@ -1971,6 +1971,13 @@ Public Class DataLayer
         Const cstrFunctionName As String = "ResizeArray_MSSQL"
 
         Try
+            ' The counter is shared by the four arrays, so it first takes this array's size.
+            If (arParms Is Nothing) Then
+                m_intParmsCnt = m_cintDefaultErrorVal
+            Else
+                m_intParmsCnt = arParms.Length
+            End If
+
             ' nothing has been copied to the array yet 
             If (m_intParmsCnt = 0) Then
 
@@ -2028,6 +2035,13 @@ Public Class DataLayer
         Const cstrFunctionName As String = "ResizeArray_OLEDB"
 
         Try
+            ' The counter is shared by the four arrays, so it first takes this array's size.
+            If (arParms Is Nothing) Then
+                m_intParmsCnt = m_cintDefaultErrorVal
+            Else
+                m_intParmsCnt = arParms.Length
+            End If
+
             ' nothing has been copied to the array yet 
             If (m_intParmsCnt = 0) Then
 
@@ -2078,6 +2092,13 @@ Public Class DataLayer
         Const cstrFunctionName As String = "ResizeArray_ODBC"
 
         Try
+            ' The counter is shared by the four arrays, so it first takes this array's size.
+            If (arParms Is Nothing) Then
+                m_intParmsCnt = m_cintDefaultErrorVal
+            Else
+                m_intParmsCnt = arParms.Length
+            End If
+
             ' nothing has been copied to the array yet 
             If (m_intParmsCnt = 0) Then
 
@@ -2128,6 +2149,13 @@ Public Class DataLayer
         Const cstrFunctionName As String = "ResizeArray_ORACLE"
 
         Try
+            ' The counter is shared by the four arrays, so it first takes this array's size.
+            If (arParms Is Nothing) Then
+                m_intParmsCnt = m_cintDefaultErrorVal
+            Else
+                m_intParmsCnt = arParms.Length
+            End If
+
             ' nothing has been copied to the array yet 
             If (m_intParmsCnt = 0) Then
 
@@ -2537,7 +2565,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -2546,7 +2577,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -2720,7 +2753,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -2729,7 +2765,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -2905,7 +2943,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -2914,7 +2955,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3084,7 +3127,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3093,7 +3139,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3331,7 +3379,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3340,7 +3391,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3482,7 +3535,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3491,7 +3547,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3633,7 +3691,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3642,7 +3703,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3784,7 +3847,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3793,7 +3859,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 

@@ -210,22 +210,22 @@ Public Class OpenDBConnection
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             m_cstrErrLogFile = ErrLogFile
 
             m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             m_strDrv = Driver.ToString
-            Provider.Trim()
+            Provider = Provider.Trim()
             m_strProvider = Provider.ToString
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             m_strSvr = ServerName.ToString
-            UserID.Trim()
+            UserID = UserID.Trim()
             m_strUsr = UserID.ToString
             UserPassword.Trim()
             m_strPwd = UserPassword.ToString
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             m_strDB = ConnectDB.ToString
             ' A timeout of 0 or below is ignored, so the default of 60 from InitializeVal
             ' stays in place.
@@ -240,12 +240,12 @@ Public Class OpenDBConnection
             m_blnIntegratedSecurity = UseIntegratedSecurity
             m_blnPersistSecurity = PersistSecurity
             m_blnEncryt = UseEncryption
-            Protocol.Trim()
+            Protocol = Protocol.Trim()
             m_strProtocol = Protocol.ToString
             m_blnExclusiveMode = UseExclusiveMode
             m_intMSAccessOpenMode = OpenMode
 
-            FileExtension.Trim()
+            FileExtension = FileExtension.Trim()
             m_strFileExtension = FileExtension.ToString
 
             UserDefinedConnectString.Trim()
@@ -302,23 +302,23 @@ Public Class OpenDBConnection
             ' default set by InitializeVal.
             Me.m_blnShowMSG = ShowMSG
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             m_cstrErrLogFile = ErrLogFile
 
 
             m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             m_strDrv = Driver.ToString
-            Provider.Trim()
+            Provider = Provider.Trim()
             m_strProvider = Provider.ToString
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             m_strSvr = ServerName.ToString
-            UserID.Trim()
+            UserID = UserID.Trim()
             m_strUsr = UserID.ToString
             UserPassword.Trim()
             m_strPwd = UserPassword.ToString
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             m_strDB = ConnectDB.ToString
 
         Catch ex As Exception
@@ -352,7 +352,7 @@ Public Class OpenDBConnection
             ' string or ConnectDBOpt with its fields.
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             m_cstrErrLogFile = ErrLogFile
 
         Catch ex As Exception
@@ -388,7 +388,7 @@ Public Class OpenDBConnection
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             m_cstrErrLogFile = ErrLogFile
 
             UserDefinedConnectString.Trim()
@@ -484,22 +484,22 @@ Public Class OpenDBConnection
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             m_cstrErrLogFile = ErrLogFile
 
             m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             m_strDrv = Driver.ToString
-            Provider.Trim()
+            Provider = Provider.Trim()
             m_strProvider = Provider.ToString
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             m_strSvr = ServerName.ToString
-            UserID.Trim()
+            UserID = UserID.Trim()
             m_strUsr = UserID.ToString
             UserPassword.Trim()
             m_strPwd = UserPassword.ToString
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             m_strDB = ConnectDB.ToString
             ' A timeout of 0 or below keeps the current value rather than the default, since
             ' InitializeVal is not rerun here.
@@ -512,12 +512,12 @@ Public Class OpenDBConnection
             m_blnIntegratedSecurity = UseIntegratedSecurity
             m_blnPersistSecurity = PersistSecurity
             m_blnEncryt = UseEncryption
-            Protocol.Trim()
+            Protocol = Protocol.Trim()
             m_strProtocol = Protocol.ToString
             m_blnExclusiveMode = UseExclusiveMode
             m_intMSAccessOpenMode = OpenMode
 
-            FileExtension.Trim()
+            FileExtension = FileExtension.Trim()
             m_strFileExtension = FileExtension.ToString
 
             UserDefinedConnectString.Trim()
@@ -568,22 +568,22 @@ Public Class OpenDBConnection
             ' held before this call.
             Me.m_blnShowMSG = ShowMSG
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             m_cstrErrLogFile = ErrLogFile
 
             m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             m_strDrv = Driver.ToString
-            Provider.Trim()
+            Provider = Provider.Trim()
             m_strProvider = Provider.ToString
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             m_strSvr = ServerName.ToString
-            UserID.Trim()
+            UserID = UserID.Trim()
             m_strUsr = UserID.ToString
             UserPassword.Trim()
             m_strPwd = UserPassword.ToString
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             m_strDB = ConnectDB.ToString
 
         Catch ex As Exception
@@ -611,7 +611,7 @@ Public Class OpenDBConnection
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             ' Only the logging settings change; connection settings are untouched.
             m_cstrErrLogFile = ErrLogFile
         Catch ex As Exception
@@ -643,7 +643,7 @@ Public Class OpenDBConnection
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             m_cstrErrLogFile = ErrLogFile
 
             ' An empty string keeps any user-defined string set earlier.
@@ -688,7 +688,7 @@ Public Class OpenDBConnection
         Set(ByVal Value As String)
             ' Unlike the other string setters, this one has no Try, so a Nothing value throws
             ' straight to the caller.
-            Value.Trim()
+            Value = Value.Trim()
             m_cstrErrLogFile = Value.ToString
         End Set
     End Property
@@ -720,7 +720,7 @@ Public Class OpenDBConnection
 
         Set(ByVal Value As String)
             Try
-                Value.Trim()
+                Value = Value.Trim()
                 ' Most ODBC options require it and place it inside braces.
                 m_strDrv = Value
             Catch ex As Exception
@@ -747,7 +747,7 @@ Public Class OpenDBConnection
 
         Set(ByVal Value As String)
             Try
-                Value.Trim()
+                Value = Value.Trim()
                 ' For the Oracle options this is the Data Source value.
                 m_strSvr = Value
             Catch ex As Exception
@@ -770,7 +770,7 @@ Public Class OpenDBConnection
 
         Set(ByVal Value As String)
             Try
-                Value.Trim()
+                Value = Value.Trim()
                 ' Most server options require it; the DSN, ODBC and OLE DB options leave it
                 ' out when empty.
                 m_strUsr = Value
@@ -817,7 +817,7 @@ Public Class OpenDBConnection
 
         Set(ByVal Value As String)
             Try
-                Value.Trim()
+                Value = Value.Trim()
                 ' For DSN, text, Excel and Access options this holds a DSN name or a file or
                 ' folder path rather than a database name.
                 m_strDB = Value
@@ -841,7 +841,7 @@ Public Class OpenDBConnection
 
         Set(ByVal Value As String)
             Try
-                Value.Trim()
+                Value = Value.Trim()
                 ' An empty provider selects the default for options that have one. The generic
                 ' OLE DB option then fails with -8.
                 m_strProvider = Value
@@ -880,7 +880,7 @@ Public Class OpenDBConnection
 
         Set(ByVal Value As String)
             Try
-                Value.Trim()
+                Value = Value.Trim()
                 ' Read only by the MSSQL_CLIENT option, where an empty value means dbmssocn.
                 m_strProtocol = Value
             Catch ex As Exception
@@ -903,7 +903,7 @@ Public Class OpenDBConnection
 
         Set(ByVal Value As String)
             Try
-                Value.Trim()
+                Value = Value.Trim()
                 ' Read only by the text ODBC option, and added after the fixed extension list.
                 m_strFileExtension = Value
             Catch ex As Exception

@@ -60,6 +60,8 @@ Public Class ErrorLogFile
         Dim sw As StreamWriter = Nothing
         Dim tmpString As String
         Try
+            ' LastError tells of this write only.
+            m_LastErrCode = 0
             If Not m_strLogFileName.Trim = "" Then          'open the file
                 ' True appends to an existing file; Encoding.Default is the system ANSI code page.
                 sw = New StreamWriter(m_strLogFileName, True, System.Text.Encoding.Default)
