@@ -14,8 +14,8 @@ Imports OpenDBConnection
 ''' <summary>
 ''' Runs one stored procedure or SQL statement per call against the provider chosen by ConnectDBOpt.
 ''' A fresh connection is opened and closed inside each call. The methods report failure through
-''' LastErr (-1), LastException and ErrorSource instead of throwing. The last command and the
-''' collected parameters stay on the instance between calls.
+''' LastErr (-1), LastException and ErrorSource instead of throwing. The last command stays on
+''' the instance between calls; the collected parameters serve the next ExecSP only.
 ''' </summary>
 Public Class DataLayer
     Implements IDisposable
@@ -353,29 +353,29 @@ Public Class DataLayer
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             Me.m_strDrv = Driver.ToString
 
-            Provider.Trim()
+            Provider = Provider.Trim()
             Me.m_strProvider = Provider.ToString
 
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             Me.m_strSvr = ServerName.ToString
 
-            UserID.Trim()
+            UserID = UserID.Trim()
             Me.m_strUsr = UserID.ToString
 
             UserPassword.Trim()
             Me.m_strPwd = UserPassword.ToString
 
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             Me.m_strDB = ConnectDB.ToString
 
             ' A timeout of zero or less keeps the default of 30 from InitializeVal. An omitted
@@ -395,14 +395,14 @@ Public Class DataLayer
 
             Me.m_blnEncryt = UseEncryption
 
-            Protocol.Trim()
+            Protocol = Protocol.Trim()
             Me.m_strProtocol = Protocol.ToString
 
             Me.m_blnExclusiveMode = UseExclusiveMode
 
             Me.m_intMSAccessOpenMode = OpenMode
 
-            FileExtension.Trim()
+            FileExtension = FileExtension.Trim()
             Me.m_strFileExtension = FileExtension.ToString
 
             UserDefinedConnectString.Trim()
@@ -465,29 +465,29 @@ Public Class DataLayer
             ' Assign property to the global variable
             Me.m_blnShowMSG = ShowMSG
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             Me.m_strDrv = Driver.ToString
 
-            Provider.Trim()
+            Provider = Provider.Trim()
             Me.m_strProvider = Provider.ToString
 
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             Me.m_strSvr = ServerName.ToString
 
-            UserID.Trim()
+            UserID = UserID.Trim()
             Me.m_strUsr = UserID.ToString
 
             UserPassword.Trim()
             Me.m_strPwd = UserPassword.ToString
 
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             Me.m_strDB = ConnectDB.ToString
 
             If ConnectionTimeOut > 0 Then
@@ -533,7 +533,7 @@ Public Class DataLayer
 
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
         Catch ex As Exception
@@ -581,7 +581,7 @@ Public Class DataLayer
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
@@ -804,29 +804,29 @@ Public Class DataLayer
 
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             Me.m_strDrv = Driver.ToString
 
-            Provider.Trim()
+            Provider = Provider.Trim()
             Me.m_strProvider = Provider.ToString
 
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             Me.m_strSvr = ServerName.ToString
 
-            UserID.Trim()
+            UserID = UserID.Trim()
             Me.m_strUsr = UserID.ToString
 
             UserPassword.Trim()
             Me.m_strPwd = UserPassword.ToString
 
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             Me.m_strDB = ConnectDB.ToString
 
             ' A timeout of zero or less keeps the current value.
@@ -845,14 +845,14 @@ Public Class DataLayer
 
             Me.m_blnEncryt = UseEncryption
 
-            Protocol.Trim()
+            Protocol = Protocol.Trim()
             Me.m_strProtocol = Protocol.ToString
 
             Me.m_blnExclusiveMode = UseExclusiveMode
 
             Me.m_intMSAccessOpenMode = OpenMode
 
-            FileExtension.Trim()
+            FileExtension = FileExtension.Trim()
             Me.m_strFileExtension = FileExtension.ToString
 
             UserDefinedConnectString.Trim()
@@ -911,29 +911,29 @@ Public Class DataLayer
             ' Assign property to the global variable
             Me.m_blnShowMSG = ShowMSG
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
-            Driver.Trim()
+            Driver = Driver.Trim()
             Me.m_strDrv = Driver.ToString
 
-            Provider.Trim()
+            Provider = Provider.Trim()
             Me.m_strProvider = Provider.ToString
 
-            ServerName.Trim()
+            ServerName = ServerName.Trim()
             Me.m_strSvr = ServerName.ToString
 
-            UserID.Trim()
+            UserID = UserID.Trim()
             Me.m_strUsr = UserID.ToString
 
             UserPassword.Trim()
             Me.m_strPwd = UserPassword.ToString
 
-            ConnectDB.Trim()
+            ConnectDB = ConnectDB.Trim()
             Me.m_strDB = ConnectDB.ToString
 
             If ConnectionTimeOut > 0 Then
@@ -977,7 +977,7 @@ Public Class DataLayer
 
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
         Catch ex As Exception
@@ -1020,7 +1020,7 @@ Public Class DataLayer
             Me.m_blnShowMSG = ShowMSG
             Me.m_blnWriteLog = WriteLog
 
-            ErrLogFile.Trim()
+            ErrLogFile = ErrLogFile.Trim()
             Me.m_cstrErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
@@ -1062,7 +1062,7 @@ Public Class DataLayer
         Set(ByVal Value As String)
 
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
 
             ' Assigning Nothing makes the Trim call above throw. The setter has no handler, so the
             ' exception reaches the caller.
@@ -1116,7 +1116,7 @@ Public Class DataLayer
         Set(ByVal Value As String)
 
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
 
             ' Assigning Nothing makes the Trim call above throw, and the exception reaches the
             ' caller.
@@ -1145,7 +1145,7 @@ Public Class DataLayer
         Set(ByVal Value As String)
 
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
 
             Me.m_strSvr = Value
 
@@ -1171,7 +1171,7 @@ Public Class DataLayer
 
         Set(ByVal Value As String)
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
             Me.m_strUsr = Value
 
         End Set
@@ -1221,7 +1221,7 @@ Public Class DataLayer
 
         Set(ByVal Value As String)
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
             Me.m_strDB = Value
 
         End Set
@@ -1247,7 +1247,7 @@ Public Class DataLayer
         Set(ByVal Value As String)
 
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
 
             Me.m_strProvider = Value
 
@@ -1298,7 +1298,7 @@ Public Class DataLayer
 
         Set(ByVal Value As String)
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
             Me.m_strProtocol = Value
 
         End Set
@@ -1323,7 +1323,7 @@ Public Class DataLayer
 
         Set(ByVal Value As String)
             'Trim value of incoming
-            Value.Trim()
+            Value = Value.Trim()
             Me.m_strFileExtension = Value
 
         End Set
@@ -1650,8 +1650,8 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Const cstrFunctionName As String = "InputCommandParms_MSSQL"
 
-        ' m_intParmsCnt is a single counter shared by all four provider arrays. It is both the
-        ' next free slot and the basis for resizing, whichever provider's overload is called.
+        ' m_intParmsCnt is a single counter shared by all four provider arrays. ResizeArray sets
+        ' it to the size of the array being added to, so it is then that array's next free slot.
         Try
             ' increase array
             ResizeArray(m_ar_MSSQL_Parms)
@@ -1971,6 +1971,13 @@ Public Class DataLayer
         Const cstrFunctionName As String = "ResizeArray_MSSQL"
 
         Try
+            ' The counter is shared by the four arrays, so it first takes this array's size.
+            If (arParms Is Nothing) Then
+                m_intParmsCnt = m_cintDefaultErrorVal
+            Else
+                m_intParmsCnt = arParms.Length
+            End If
+
             ' nothing has been copied to the array yet 
             If (m_intParmsCnt = 0) Then
 
@@ -2028,6 +2035,13 @@ Public Class DataLayer
         Const cstrFunctionName As String = "ResizeArray_OLEDB"
 
         Try
+            ' The counter is shared by the four arrays, so it first takes this array's size.
+            If (arParms Is Nothing) Then
+                m_intParmsCnt = m_cintDefaultErrorVal
+            Else
+                m_intParmsCnt = arParms.Length
+            End If
+
             ' nothing has been copied to the array yet 
             If (m_intParmsCnt = 0) Then
 
@@ -2078,6 +2092,13 @@ Public Class DataLayer
         Const cstrFunctionName As String = "ResizeArray_ODBC"
 
         Try
+            ' The counter is shared by the four arrays, so it first takes this array's size.
+            If (arParms Is Nothing) Then
+                m_intParmsCnt = m_cintDefaultErrorVal
+            Else
+                m_intParmsCnt = arParms.Length
+            End If
+
             ' nothing has been copied to the array yet 
             If (m_intParmsCnt = 0) Then
 
@@ -2128,6 +2149,13 @@ Public Class DataLayer
         Const cstrFunctionName As String = "ResizeArray_ORACLE"
 
         Try
+            ' The counter is shared by the four arrays, so it first takes this array's size.
+            If (arParms Is Nothing) Then
+                m_intParmsCnt = m_cintDefaultErrorVal
+            Else
+                m_intParmsCnt = arParms.Length
+            End If
+
             ' nothing has been copied to the array yet 
             If (m_intParmsCnt = 0) Then
 
@@ -2394,6 +2422,14 @@ Public Class DataLayer
                 '----------------------------------------------------------------------
         End Select
 
+        ' The stored parameters served this call only, so they are not sent again with the
+        ' next procedure. The command keeps them for OutputCommandParms.
+        m_intParmsCnt = m_cintDefaultErrorVal
+        m_ar_MSSQL_Parms = Nothing
+        m_ar_OLEDB_Parms = Nothing
+        m_ar_ODBC_Parms = Nothing
+        m_ar_ORACLE_Parms = Nothing
+
     End Sub            ' end of the Sub ExecSP()
 
     '--------------------------------------------------------------------------------------------------
@@ -2440,6 +2476,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_MSSQL IsNot Nothing) Then
+                    m_cmd_MSSQL.Parameters.Clear()
+                End If
+
                 ' create the command object
                 m_cmd_MSSQL = New SqlCommand
 
@@ -2452,9 +2494,8 @@ Public Class DataLayer
                 ' add parameters
                 If (Not (m_ar_MSSQL_Parms) Is Nothing) Then
 
-                    ' The parameter arrays are not emptied after a call. Only construction resets
-                    ' them, so parameters added earlier are attached again on every later ExecSP
-                    ' with this instance.
+                    ' ExecSP empties the parameter arrays after each call, so only the parameters
+                    ' added since the previous call are attached.
                     For intIdx = LBound(m_ar_MSSQL_Parms) To UBound(m_ar_MSSQL_Parms)
 
                         ' add parameters to command
@@ -2524,7 +2565,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -2533,7 +2577,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -2625,6 +2671,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_OLEDB IsNot Nothing) Then
+                    m_cmd_OLEDB.Parameters.Clear()
+                End If
+
                 ' create the command object
                 m_cmd_OLEDB = New OleDbCommand
 
@@ -2701,7 +2753,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -2710,7 +2765,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -2799,6 +2856,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_ODBC IsNot Nothing) Then
+                    m_cmd_ODBC.Parameters.Clear()
+                End If
+
                 ' create the command object
                 m_cmd_ODBC = New OdbcCommand
 
@@ -2880,7 +2943,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -2889,7 +2955,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -2976,6 +3044,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_ORACLE IsNot Nothing) Then
+                    m_cmd_ORACLE.Parameters.Clear()
+                End If
+
                 ' create the command object
                 m_cmd_ORACLE = New OracleCommand
 
@@ -3053,7 +3127,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3062,7 +3139,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3235,6 +3314,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_MSSQL IsNot Nothing) Then
+                    m_cmd_MSSQL.Parameters.Clear()
+                End If
+
                 ' create the command object 
                 m_cmd_MSSQL = New SqlCommand(strSQLCmd, cnn)
 
@@ -3294,7 +3379,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3303,7 +3391,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3380,6 +3470,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_OLEDB IsNot Nothing) Then
+                    m_cmd_OLEDB.Parameters.Clear()
+                End If
+
                 ' create the command object 
                 m_cmd_OLEDB = New OleDbCommand(strSQLCmd, cnn)
 
@@ -3439,7 +3535,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3448,7 +3547,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3525,6 +3626,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_ODBC IsNot Nothing) Then
+                    m_cmd_ODBC.Parameters.Clear()
+                End If
+
                 ' create the command object 
                 m_cmd_ODBC = New OdbcCommand(strSQLCmd, cnn)
 
@@ -3584,7 +3691,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3593,7 +3703,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -3671,6 +3783,12 @@ Public Class DataLayer
             ' If connection open successfull , prepare to run command
             If (Me.m_intRtn = m_cintDefaultErrorVal) Then
 
+                ' The previous command gives up its parameters, so the same parameter
+                ' objects can be attached to this one.
+                If (m_cmd_ORACLE IsNot Nothing) Then
+                    m_cmd_ORACLE.Parameters.Clear()
+                End If
+
                 ' create the command object 
                 m_cmd_ORACLE = New OracleCommand(strSQLCmd, cnn)
 
@@ -3729,7 +3847,10 @@ Public Class DataLayer
                         'Table, Table1, Qualified table names such as Owner.Table are 
                         'returned from SQL Server with names such as Owner.Table, Owner.Table1, 
                         'and so on.
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        If (m_blnAddPrimaryKey = True) Then
+                            ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                        End If
 
                         ' populate 
                         ' Return total records in dsResult
@@ -3738,7 +3859,9 @@ Public Class DataLayer
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
-                        daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        If (m_blnAddPrimaryKey = True) Then
+                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                        End If
 
                         ' populate
                         ' Return total records in dsResult 
@@ -4150,7 +4273,7 @@ Public Class DataLayer
         Dim intIdx As Integer
         Dim intParmsCnt As Integer  'variable this class uses
         Dim strStoredProcedure As String = ""
-        ' The count starts at 0, so a Nothing array skips the build and leaves the result empty.
+        ' The count starts at 0, so a Nothing array gives a call escape with no parameter list.
         intParmsCnt = 0
         blnHasOutputParms = False
 
@@ -4162,8 +4285,6 @@ Public Class DataLayer
             '----------------------------------------------------------------------
             ' First, determine if there is a return value parameter.
             If Not (m_ar_ODBC_Parms) Is Nothing Then
-                ' With no ODBC parameters stored, intParmsCnt stays 0 and the function returns an
-                ' empty string rather than a call escape.
                 intParmsCnt = ((m_ar_ODBC_Parms).Length)
                 For intIdx = LBound(m_ar_ODBC_Parms) To UBound(m_ar_ODBC_Parms)
 
@@ -4176,8 +4297,8 @@ Public Class DataLayer
                 Next
             End If
             '----------------------------------------------------------------------
-            ' Building command.
-            If (intParmsCnt > 0) Then
+            ' Building command. A procedure without parameters gives "{CALL GetOrder }".
+            If (strOrgName <> "") Then
                 '------------------------------------------------------------------------------------------
                 strStoredProcedure = "{"
 
