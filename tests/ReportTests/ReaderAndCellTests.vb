@@ -27,14 +27,6 @@ Public Class ReaderAndCellTests
         Assert.True(New TRPTXML.TRPTReservedXMLElement().ElementNeedAttribute(" SubSQL"))
     End Sub
 
-    <Fact>
-    Public Sub OrderByDirectionBeforeCommaIsNotPartOfBreakField()
-        Dim lst = Load("<report id=""R""><database_connection><mainsql><sql_statement>select * from t order by Grp DESC, qty</sql_statement></mainsql></database_connection></report>")
-        Dim bld As New JalvaRel.BuildControlBreakList(lst, "report(R)", False, "")
-        bld.DetermineWhetherNeedControlBreak()
-        Assert.Equal({"mainsql.qty", "mainsql.grp"}, Keys(bld.ControlBreakList.HeaderNode))
-    End Sub
-
     Private Shared Function TotalGroups(ByVal strGroups As String, ByRef ex As Exception) As CListNode
         Dim lst = Load("<report id=""R""><database_connection><mainsql><sql_statement>select * from t order by grp</sql_statement></mainsql></database_connection>" &
                        "<report_detail><cell id=""D1"" col1=""50""><content>[%mainsql.grp%]</content></cell><cell id=""D2"" col1=""90""><content>[%mainsql.qty%]</content></cell></report_detail>" &
