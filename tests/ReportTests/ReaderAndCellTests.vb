@@ -3,12 +3,6 @@ Imports Xunit
 
 ''' <summary>The definition reader, the control break and total lists, and the cell list and cell.</summary>
 Public Class ReaderAndCellTests
-    Private Shared Function Load(ByVal strXml As String) As CList
-        Using rdr As New TRPTXML.TRPTXMLReader(WriteXml(strXml), False, "")
-            Return rdr.GetXMLContent()
-        End Using
-    End Function
-
     Private Shared Function Keys(ByVal n As CListNode) As String()
         Dim lst As New List(Of String)
         While n IsNot Nothing : lst.Add(CStr(n.KeyValue)) : n = n.NextNode : End While
@@ -17,7 +11,7 @@ Public Class ReaderAndCellTests
 
     <Fact>
     Public Sub ReaderKeepsRepeatedSiblingsApartAndReadsCData()
-        Dim lst = Load("<report id=""R""><report_header><cell><content>first</content></cell>" &
+        Dim lst = RuleTests.Load("<report id=""R""><report_header><cell><content>first</content></cell>" &
                        "<cell><content><![CDATA[a < b & c]]></content><font>Arial</font></cell></report_header></report>")
         Dim first = lst.HeaderNode.FirstChildNode.FirstChildNode
         Assert.Equal({"content"}, Keys(first.FirstChildNode))
@@ -28,7 +22,7 @@ Public Class ReaderAndCellTests
     End Sub
 
     Private Shared Function TotalGroups(ByVal strGroups As String, ByRef ex As Exception) As CListNode
-        Dim lst = Load("<report id=""R""><database_connection><mainsql><sql_statement>select * from t order by grp</sql_statement></mainsql></database_connection>" &
+        Dim lst = RuleTests.Load("<report id=""R""><database_connection><mainsql><sql_statement>select * from t order by grp</sql_statement></mainsql></database_connection>" &
                        "<report_detail><cell id=""D1"" col1=""50""><content>[%mainsql.grp%]</content></cell><cell id=""D2"" col1=""90""><content>[%mainsql.qty%]</content></cell></report_detail>" &
                        "<report_control_break>" & strGroups & "</report_control_break></report>")
         Dim cbl As New JalvaRel.BuildControlBreakList(lst, "report(R)", False, "")

@@ -28,7 +28,7 @@ Public Class RuleTests
         End Try
     End Sub
 
-    Private Shared Function Load(ByVal strXml As String) As CList
+    Friend Shared Function Load(ByVal strXml As String) As CList
         Using rdr As New TRPTXML.TRPTXMLReader(WriteXml(strXml), False, "")
             Return rdr.GetXMLContent()
         End Using
