@@ -14,10 +14,10 @@ Public Class ErrorLogFile
 
     '1-Constructors
     Public Sub New()
-        InitIalVar()
+        InitialVar()
     End Sub
     Public Sub New(ByVal strLogFileName As String)
-        InitIalVar()
+        InitialVar()
         m_strLogFileName = strLogFileName.Trim
     End Sub
     '2-properties
@@ -90,7 +90,7 @@ Public Class ErrorLogFile
     End Sub
 
     '4-Private functions & subroutines
-    Private Sub InitIalVar()
+    Private Sub InitialVar()
         m_strLogFileName = ""
         m_LastErrCode = 0
         m_ex = Nothing
