@@ -58,7 +58,6 @@ Public Class ErrorLogFile
     '3-public & shared functions & subroutines
     Public Sub WriteToErrorLog()
         Dim sw As StreamWriter = Nothing
-        Dim tmpString As String
         Try
             ' LastError tells of this write only.
             m_LastErrCode = 0
@@ -67,13 +66,10 @@ Public Class ErrorLogFile
                 sw = New StreamWriter(m_strLogFileName, True, System.Text.Encoding.Default)
                 sw.AutoFlush = True
 
-                tmpString = "Error occurs in " & m_ErrModule _
-                    & " on " & Date.Now.ToString
-                sw.WriteLine(tmpString)
-                tmpString = "Error Description :- " & vbCrLf & m_ErrMessage
-                sw.WriteLine(tmpString)
-                tmpString = "".PadLeft(80, "-"c)
-                sw.WriteLine(tmpString)
+                sw.WriteLine("Error occurs in " & m_ErrModule _
+                    & " on " & Date.Now.ToString)
+                sw.WriteLine("Error Description :- " & vbCrLf & m_ErrMessage)
+                sw.WriteLine("".PadLeft(80, "-"c))
             Else
                 Throw New System.Exception("no any log file is specified !")
             End If
