@@ -210,7 +210,7 @@ Public Class DataLayer
     Private m_intParmsCnt As Integer
 
     ' variable to hold the log file name
-    Private m_cstrErrLogFile As String
+    Private m_strErrLogFile As String
 
     ' variable to hold the last return value from call the function
     Private m_intRtn As Integer
@@ -354,7 +354,7 @@ Public Class DataLayer
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            Me.m_cstrErrLogFile = ErrLogFile
+            Me.m_strErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
@@ -466,7 +466,7 @@ Public Class DataLayer
             Me.m_blnShowMSG = ShowMSG
 
             ErrLogFile = ErrLogFile.Trim()
-            Me.m_cstrErrLogFile = ErrLogFile
+            Me.m_strErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
@@ -534,7 +534,7 @@ Public Class DataLayer
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            Me.m_cstrErrLogFile = ErrLogFile
+            Me.m_strErrLogFile = ErrLogFile
 
         Catch ex As Exception
             ClassErrorHandle(ex, cstrFunctionName)
@@ -582,7 +582,7 @@ Public Class DataLayer
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            Me.m_cstrErrLogFile = ErrLogFile
+            Me.m_strErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
@@ -694,7 +694,7 @@ Public Class DataLayer
 
         '----------------------------------------------------------------------
         ' set local variables to default values
-        Me.m_cstrErrLogFile = ""
+        Me.m_strErrLogFile = ""
 
         ' LastErr starts at 0, so a new instance reports success until something fails.
         Me.m_intRtn = m_cintDefaultErrorVal
@@ -805,7 +805,7 @@ Public Class DataLayer
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            Me.m_cstrErrLogFile = ErrLogFile
+            Me.m_strErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
@@ -912,7 +912,7 @@ Public Class DataLayer
             Me.m_blnShowMSG = ShowMSG
 
             ErrLogFile = ErrLogFile.Trim()
-            Me.m_cstrErrLogFile = ErrLogFile
+            Me.m_strErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
@@ -978,7 +978,7 @@ Public Class DataLayer
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            Me.m_cstrErrLogFile = ErrLogFile
+            Me.m_strErrLogFile = ErrLogFile
 
         Catch ex As Exception
             ClassErrorHandle(ex, cstrFunctionName)
@@ -1021,7 +1021,7 @@ Public Class DataLayer
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            Me.m_cstrErrLogFile = ErrLogFile
+            Me.m_strErrLogFile = ErrLogFile
 
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
@@ -1066,7 +1066,7 @@ Public Class DataLayer
 
             ' Assigning Nothing makes the Trim call above throw. The setter has no handler, so the
             ' exception reaches the caller.
-            Me.m_cstrErrLogFile = Value.ToString()
+            Me.m_strErrLogFile = Value.ToString()
 
         End Set
 
@@ -4051,7 +4051,7 @@ Public Class DataLayer
                     New OpenDBConnection.OpenDBConnection( _
                                                         Me.m_blnShowMSG, _
                                                         Me.m_blnWriteLog, _
-                                                        Me.m_cstrErrLogFile, _
+                                                        Me.m_strErrLogFile, _
                                                         Me.m_enumCnnDBOpt, _
                                                         Me.m_strDrv, _
                                                         Me.m_strProvider, _
@@ -4110,7 +4110,7 @@ Public Class DataLayer
                     New OpenDBConnection.OpenDBConnection( _
                                                         Me.m_blnShowMSG, _
                                                         Me.m_blnWriteLog, _
-                                                        Me.m_cstrErrLogFile, _
+                                                        Me.m_strErrLogFile, _
                                                         Me.m_enumCnnDBOpt, _
                                                         Me.m_strDrv, _
                                                         Me.m_strProvider, _
@@ -4163,7 +4163,7 @@ Public Class DataLayer
                     New OpenDBConnection.OpenDBConnection( _
                                                         Me.m_blnShowMSG, _
                                                         Me.m_blnWriteLog, _
-                                                        Me.m_cstrErrLogFile, _
+                                                        Me.m_strErrLogFile, _
                                                         Me.m_enumCnnDBOpt, _
                                                         Me.m_strDrv, _
                                                         Me.m_strProvider, _
@@ -4217,7 +4217,7 @@ Public Class DataLayer
                     New OpenDBConnection.OpenDBConnection( _
                                                         Me.m_blnShowMSG, _
                                                         Me.m_blnWriteLog, _
-                                                        Me.m_cstrErrLogFile, _
+                                                        Me.m_strErrLogFile, _
                                                         Me.m_enumCnnDBOpt, _
                                                         Me.m_strDrv, _
                                                         Me.m_strProvider, _
@@ -4406,9 +4406,9 @@ Public Class DataLayer
 
             '-----------------------------------------------------------------------
             ' Writes the error log file if the switch is turn on
-            If (Me.m_blnWriteLog = True AndAlso Me.m_cstrErrLogFile <> "") Then
+            If (Me.m_blnWriteLog = True AndAlso Me.m_strErrLogFile <> "") Then
                 '------------------------------------------------------------------------------------------
-                objErrLog = New ErrorLogFile.ErrorLogFile(Me.m_cstrErrLogFile)
+                objErrLog = New ErrorLogFile.ErrorLogFile(Me.m_strErrLogFile)
 
                 ' A log entry is written only when WriteLog is True and a log file name is set.
                 ' Each error creates a new ErrorLogFile object for that file.

@@ -45,7 +45,7 @@ Public Class OpenDBConnection
     ''' <summary>
     ''' This will have a value as the File path that will belong this errors and execptions.
     ''' </summary>
-    Private m_cstrErrLogFile As String
+    Private m_strErrLogFile As String
 
     ''' <summary>
     ''' This will be a connection to an specified database from one of this class's dependences.
@@ -211,7 +211,7 @@ Public Class OpenDBConnection
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            m_cstrErrLogFile = ErrLogFile
+            m_strErrLogFile = ErrLogFile
 
             m_enumCnnDBOpt = ConnectDBOpt
 
@@ -303,7 +303,7 @@ Public Class OpenDBConnection
             Me.m_blnShowMSG = ShowMSG
 
             ErrLogFile = ErrLogFile.Trim()
-            m_cstrErrLogFile = ErrLogFile
+            m_strErrLogFile = ErrLogFile
 
 
             m_enumCnnDBOpt = ConnectDBOpt
@@ -353,7 +353,7 @@ Public Class OpenDBConnection
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            m_cstrErrLogFile = ErrLogFile
+            m_strErrLogFile = ErrLogFile
 
         Catch ex As Exception
             Call ClassErrorHandle(ex, "New_Separate_Basic")
@@ -389,7 +389,7 @@ Public Class OpenDBConnection
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            m_cstrErrLogFile = ErrLogFile
+            m_strErrLogFile = ErrLogFile
 
             UserDefinedConnectString.Trim()
             If Not UserDefinedConnectString.ToString = String.Empty And _
@@ -485,7 +485,7 @@ Public Class OpenDBConnection
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            m_cstrErrLogFile = ErrLogFile
+            m_strErrLogFile = ErrLogFile
 
             m_enumCnnDBOpt = ConnectDBOpt
 
@@ -569,7 +569,7 @@ Public Class OpenDBConnection
             Me.m_blnShowMSG = ShowMSG
 
             ErrLogFile = ErrLogFile.Trim()
-            m_cstrErrLogFile = ErrLogFile
+            m_strErrLogFile = ErrLogFile
 
             m_enumCnnDBOpt = ConnectDBOpt
 
@@ -613,7 +613,7 @@ Public Class OpenDBConnection
 
             ErrLogFile = ErrLogFile.Trim()
             ' Only the logging settings change; connection settings are untouched.
-            m_cstrErrLogFile = ErrLogFile
+            m_strErrLogFile = ErrLogFile
         Catch ex As Exception
             Call ClassErrorHandle(ex, "ClassParameters_Separate_Basic")
 
@@ -644,7 +644,7 @@ Public Class OpenDBConnection
             Me.m_blnWriteLog = WriteLog
 
             ErrLogFile = ErrLogFile.Trim()
-            m_cstrErrLogFile = ErrLogFile
+            m_strErrLogFile = ErrLogFile
 
             ' An empty string keeps any user-defined string set earlier.
             UserDefinedConnectString.Trim()
@@ -689,7 +689,7 @@ Public Class OpenDBConnection
             ' Unlike the other string setters, this one has no Try, so a Nothing value throws
             ' straight to the caller.
             Value = Value.Trim()
-            m_cstrErrLogFile = Value.ToString
+            m_strErrLogFile = Value.ToString
         End Set
     End Property
 
@@ -1116,7 +1116,7 @@ Public Class OpenDBConnection
 
         ' An empty log path turns off log writing in ClassErrorHandle even though WriteLog
         ' defaults to True.
-        m_cstrErrLogFile = ""
+        m_strErrLogFile = ""
         ' A value of 0 means no error. OpenConnection opens a connection only while the value
         ' is still 0.
         m_intRtn = m_cintDefaultErrorVal 'set to class default error return value
@@ -2799,10 +2799,10 @@ Public Class OpenDBConnection
             If m_blnWriteLog Then
                 ' The log is written only when WriteLog is True and a log path has been set.
                 ' An empty path skips logging without raising an error.
-                If Not m_cstrErrLogFile = "" Then
+                If Not m_strErrLogFile = "" Then
                     ' A new log writer is created for each error, pointed at the current log
                     ' path.
-                    objErrH = New ErrorLogFile.ErrorLogFile(m_cstrErrLogFile)
+                    objErrH = New ErrorLogFile.ErrorLogFile(m_strErrLogFile)
                     With objErrH
                         ' The procedure-and-class text is used as the module name in the log.
                         .ErrModuleName = strUsrMsg
