@@ -237,7 +237,7 @@ Public Class DataLayer
     Private m_strProvider As String
 
     ' Variable to hold the value of the Encryption
-    Private m_blnEncryt As Boolean
+    Private m_blnEncrypt As Boolean
 
     ' Variable to hold the protocol
     Private m_strProtocol As String
@@ -393,7 +393,7 @@ Public Class DataLayer
 
             Me.m_blnPersistSecurity = PersistSecurity
 
-            Me.m_blnEncryt = UseEncryption
+            Me.m_blnEncrypt = UseEncryption
 
             Protocol = Protocol.Trim()
             Me.m_strProtocol = Protocol.ToString
@@ -708,7 +708,7 @@ Public Class DataLayer
         Me.m_strDB = ""
         Me.m_strProvider = ""
 
-        Me.m_blnEncryt = False
+        Me.m_blnEncrypt = False
         Me.m_strProtocol = ""
         Me.m_strFileExtension = ""
 
@@ -843,7 +843,7 @@ Public Class DataLayer
 
             Me.m_blnPersistSecurity = PersistSecurity
 
-            Me.m_blnEncryt = UseEncryption
+            Me.m_blnEncrypt = UseEncryption
 
             Protocol = Protocol.Trim()
             Me.m_strProtocol = Protocol.ToString
@@ -1268,12 +1268,12 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Get
 
-            Return (Me.m_blnEncryt)
+            Return (Me.m_blnEncrypt)
 
         End Get
 
         Set(ByVal Value As Boolean)
-            Me.m_blnEncryt = Value
+            Me.m_blnEncrypt = Value
 
         End Set
 
@@ -4063,7 +4063,7 @@ Public Class DataLayer
                                                         Me.m_lngPortNo, _
                                                         Me.m_blnIntegratedSecurity, _
                                                         Me.m_blnPersistSecurity, _
-                                                        Me.m_blnEncryt, _
+                                                        Me.m_blnEncrypt, _
                                                         Me.m_strProtocol, _
                                                         Me.m_blnExclusiveMode, _
                                                         Me.m_intMSAccessOpenMode, _
@@ -4122,7 +4122,7 @@ Public Class DataLayer
                                                         Me.m_lngPortNo, _
                                                         Me.m_blnIntegratedSecurity, _
                                                         Me.m_blnPersistSecurity, _
-                                                        Me.m_blnEncryt, _
+                                                        Me.m_blnEncrypt, _
                                                         Me.m_strProtocol, _
                                                         Me.m_blnExclusiveMode, _
                                                         Me.m_intMSAccessOpenMode, _
@@ -4175,7 +4175,7 @@ Public Class DataLayer
                                                         Me.m_lngPortNo, _
                                                         Me.m_blnIntegratedSecurity, _
                                                         Me.m_blnPersistSecurity, _
-                                                        Me.m_blnEncryt, _
+                                                        Me.m_blnEncrypt, _
                                                         Me.m_strProtocol, _
                                                         Me.m_blnExclusiveMode, _
                                                         Me.m_intMSAccessOpenMode, _
@@ -4229,7 +4229,7 @@ Public Class DataLayer
                                                         Me.m_lngPortNo, _
                                                         Me.m_blnIntegratedSecurity, _
                                                         Me.m_blnPersistSecurity, _
-                                                        Me.m_blnEncryt, _
+                                                        Me.m_blnEncrypt, _
                                                         Me.m_strProtocol, _
                                                         Me.m_blnExclusiveMode, _
                                                         Me.m_intMSAccessOpenMode, _

@@ -105,7 +105,7 @@ Public Class OpenDBConnection
     ''' <summary>
     ''' This will have a value flag as the Database information encrypt.
     ''' </summary>
-    Private m_blnEncryt As Boolean
+    Private m_blnEncrypt As Boolean
 
     ''' <summary>
     ''' This will have a value as the Database network library information.
@@ -239,7 +239,7 @@ Public Class OpenDBConnection
             End If
             m_blnIntegratedSecurity = UseIntegratedSecurity
             m_blnPersistSecurity = PersistSecurity
-            m_blnEncryt = UseEncryption
+            m_blnEncrypt = UseEncryption
             Protocol = Protocol.Trim()
             m_strProtocol = Protocol.ToString
             m_blnExclusiveMode = UseExclusiveMode
@@ -511,7 +511,7 @@ Public Class OpenDBConnection
             End If
             m_blnIntegratedSecurity = UseIntegratedSecurity
             m_blnPersistSecurity = PersistSecurity
-            m_blnEncryt = UseEncryption
+            m_blnEncrypt = UseEncryption
             Protocol = Protocol.Trim()
             m_strProtocol = Protocol.ToString
             m_blnExclusiveMode = UseExclusiveMode
@@ -860,12 +860,12 @@ Public Class OpenDBConnection
     ''' <value>the boolean value will be the flag.</value>
     Public Property UseEncryption() As Boolean
         Get
-            Return m_blnEncryt
+            Return m_blnEncrypt
         End Get
 
         Set(ByVal Value As Boolean)
             ' Read only by the MSSQL_CLIENT option.
-            m_blnEncryt = Value
+            m_blnEncrypt = Value
         End Set
     End Property
 
@@ -1127,7 +1127,7 @@ Public Class OpenDBConnection
         m_strPwd = ""
         m_strDB = ""
         m_strProvider = ""
-        m_blnEncryt = False
+        m_blnEncrypt = False
         m_strProtocol = ""
         m_strFileExtension = ""
         m_blnShowMSG = False
@@ -2067,7 +2067,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(m_intCnnTimeOut)
                     ' The Encrypt key is added only when the flag is set. Otherwise it is left
                     ' out and the provider's default applies.
-                    If m_blnEncryt Then
+                    If m_blnEncrypt Then
                         stbConnect.Append(";Encrypt=yes")
                     End If
                     stbConnect.Append(";integrated security=")
