@@ -1010,7 +1010,7 @@ Public Class DataLayer
                                 ByVal ClearDataTableIfExists As Boolean, _
                                 ByVal UserDefinedConnectString As String, _
                                 Optional ByVal ConnectionTimeOut As Integer = 60, _
-                                Optional ByVal m_blnAddPrimaryKey As Boolean = False)
+                                Optional ByVal AddPrimaryKey As Boolean = False)
 
         Const cstrFunctionName As String = "ClassParameters_Separate_Basic_UserDefinedConnectString"
 
@@ -1032,9 +1032,7 @@ Public Class DataLayer
                 Me.m_intCnnTimeOut = ConnectionTimeOut
             End If
 
-            ' Inside this method the parameter named m_blnAddPrimaryKey hides the field of the
-            ' same name. The unqualified name is the argument, and Me. selects the field.
-            Me.m_blnAddPrimaryKey = m_blnAddPrimaryKey
+            Me.m_blnAddPrimaryKey = AddPrimaryKey
 
         Catch ex As Exception
             ClassErrorHandle(ex, cstrFunctionName)
