@@ -2451,7 +2451,7 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Dim cnn As SqlConnection = Nothing ' the connection
 
-        Dim daOLEDB As SqlDataAdapter = Nothing ' the data adapter
+        Dim daMSSQL As SqlDataAdapter = Nothing ' the data adapter
 
         Dim intIdx As Integer = 0               ' Loop index
 
@@ -2514,10 +2514,10 @@ Public Class DataLayer
 
                     ' need to populate a data set
                     ' using data adapter 
-                    daOLEDB = New SqlDataAdapter
+                    daMSSQL = New SqlDataAdapter
 
                     ' assign command to adapter 
-                    daOLEDB.SelectCommand = m_cmd_MSSQL
+                    daMSSQL.SelectCommand = m_cmd_MSSQL
 
                     ' Create a DataSet if it is null
                     If (dsResult Is Nothing) Then
@@ -2544,10 +2544,10 @@ Public Class DataLayer
                     If (m_blnAddPrimaryKey = True) Then
                         ' Add primary key
                         ' Add primary key to the data table
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.AddWithKey
+                        daMSSQL.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     Else
                         ' Don't add primary key.
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.Add
+                        daMSSQL.MissingSchemaAction = MissingSchemaAction.Add
                     End If
 
                     '------------------------------------------------------------------------------------------
@@ -2565,23 +2565,23 @@ Public Class DataLayer
                         'and so on.
                         If (m_blnAddPrimaryKey = True) Then
                             ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                            daMSSQL.FillSchema(dsResult, SchemaType.Mapped)
                         End If
 
                         ' populate 
                         ' Return total records in dsResult
-                        intRtnVal = daOLEDB.Fill(dsResult)
+                        intRtnVal = daMSSQL.Fill(dsResult)
                         '------------------------------------------------------------------------------------------
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
                         If (m_blnAddPrimaryKey = True) Then
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                            daMSSQL.FillSchema(dsResult, SchemaType.Mapped, strTableName)
                         End If
 
                         ' populate
                         ' Return total records in dsResult 
-                        intRtnVal = daOLEDB.Fill(dsResult, strTableName)
+                        intRtnVal = daMSSQL.Fill(dsResult, strTableName)
                     End If
                     '------------------------------------------------------------------------------------------
 
@@ -2605,10 +2605,10 @@ Public Class DataLayer
             Me.m_intRtn = m_cintMaxErrorVal
 
         Finally
-            If daOLEDB IsNot Nothing Then
-                daOLEDB.Dispose()
+            If daMSSQL IsNot Nothing Then
+                daMSSQL.Dispose()
             End If
-            daOLEDB = Nothing
+            daMSSQL = Nothing
 
             '----------------------------------------------------------------------
             ' close connection 
@@ -2833,7 +2833,7 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Dim cnn As OdbcConnection = Nothing ' the connection
 
-        Dim daOLEDB As OdbcDataAdapter = Nothing ' the data adapter
+        Dim daODBC As OdbcDataAdapter = Nothing ' the data adapter
 
         Dim intIdx As Integer = 0               ' Loop index
 
@@ -2896,10 +2896,10 @@ Public Class DataLayer
 
                     ' need to populate a data set
                     ' using data adapter 
-                    daOLEDB = New OdbcDataAdapter
+                    daODBC = New OdbcDataAdapter
 
                     ' assign command to adapter 
-                    daOLEDB.SelectCommand = m_cmd_ODBC
+                    daODBC.SelectCommand = m_cmd_ODBC
 
                     ' Create a DataSet if it is null
                     If (dsResult Is Nothing) Then
@@ -2922,10 +2922,10 @@ Public Class DataLayer
                     If (m_blnAddPrimaryKey = True) Then
                         ' Add primary key
                         ' Add primary key to the data table
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.AddWithKey
+                        daODBC.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     Else
                         ' Don't add primary key.
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.Add
+                        daODBC.MissingSchemaAction = MissingSchemaAction.Add
                     End If
 
                     '------------------------------------------------------------------------------------------
@@ -2943,23 +2943,23 @@ Public Class DataLayer
                         'and so on.
                         If (m_blnAddPrimaryKey = True) Then
                             ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                            daODBC.FillSchema(dsResult, SchemaType.Mapped)
                         End If
 
                         ' populate 
                         ' Return total records in dsResult
-                        intRtnVal = daOLEDB.Fill(dsResult)
+                        intRtnVal = daODBC.Fill(dsResult)
                         '------------------------------------------------------------------------------------------
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
                         If (m_blnAddPrimaryKey = True) Then
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                            daODBC.FillSchema(dsResult, SchemaType.Mapped, strTableName)
                         End If
 
                         ' populate
                         ' Return total records in dsResult 
-                        intRtnVal = daOLEDB.Fill(dsResult, strTableName)
+                        intRtnVal = daODBC.Fill(dsResult, strTableName)
                     End If
                     '------------------------------------------------------------------------------------------
 
@@ -2980,10 +2980,10 @@ Public Class DataLayer
             Me.m_intRtn = m_cintMaxErrorVal
 
         Finally
-            If daOLEDB IsNot Nothing Then
-                daOLEDB.Dispose()
+            If daODBC IsNot Nothing Then
+                daODBC.Dispose()
             End If
-            daOLEDB = Nothing
+            daODBC = Nothing
 
             '----------------------------------------------------------------------
             ' close connection 
@@ -3023,7 +3023,7 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Dim cnn As OracleConnection = Nothing ' the connection
 
-        Dim daOLEDB As OracleDataAdapter = Nothing ' the data adapter
+        Dim daORACLE As OracleDataAdapter = Nothing ' the data adapter
 
         Dim intIdx As Integer = 0               ' Loop index
 
@@ -3079,10 +3079,10 @@ Public Class DataLayer
 
                     ' need to populate a data set
                     ' using data adapter 
-                    daOLEDB = New OracleDataAdapter
+                    daORACLE = New OracleDataAdapter
 
                     ' assign command to adapter 
-                    daOLEDB.SelectCommand = m_cmd_ORACLE
+                    daORACLE.SelectCommand = m_cmd_ORACLE
 
                     ' Create a DataSet if it is null
                     If (dsResult Is Nothing) Then
@@ -3106,10 +3106,10 @@ Public Class DataLayer
                     If (m_blnAddPrimaryKey = True) Then
                         ' Add primary key
                         ' Add primary key to the data table
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.AddWithKey
+                        daORACLE.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     Else
                         ' Don't add primary key.
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.Add
+                        daORACLE.MissingSchemaAction = MissingSchemaAction.Add
                     End If
 
                     '------------------------------------------------------------------------------------------
@@ -3127,23 +3127,23 @@ Public Class DataLayer
                         'and so on.
                         If (m_blnAddPrimaryKey = True) Then
                             ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                            daORACLE.FillSchema(dsResult, SchemaType.Mapped)
                         End If
 
                         ' populate 
                         ' Return total records in dsResult
-                        intRtnVal = daOLEDB.Fill(dsResult)
+                        intRtnVal = daORACLE.Fill(dsResult)
                         '------------------------------------------------------------------------------------------
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
                         If (m_blnAddPrimaryKey = True) Then
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                            daORACLE.FillSchema(dsResult, SchemaType.Mapped, strTableName)
                         End If
 
                         ' populate
                         ' Return total records in dsResult 
-                        intRtnVal = daOLEDB.Fill(dsResult, strTableName)
+                        intRtnVal = daORACLE.Fill(dsResult, strTableName)
                     End If
                     '------------------------------------------------------------------------------------------
 
@@ -3164,10 +3164,10 @@ Public Class DataLayer
             Me.m_intRtn = m_cintMaxErrorVal
 
         Finally
-            If daOLEDB IsNot Nothing Then
-                daOLEDB.Dispose()
+            If daORACLE IsNot Nothing Then
+                daORACLE.Dispose()
             End If
-            daOLEDB = Nothing
+            daORACLE = Nothing
 
             '----------------------------------------------------------------------
             ' close connection 
@@ -3293,7 +3293,7 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Dim cnn As SqlConnection = Nothing ' the connection
 
-        Dim daOLEDB As SqlDataAdapter = Nothing ' the data adapter
+        Dim daMSSQL As SqlDataAdapter = Nothing ' the data adapter
 
         '----------------------------------------------------------------------
         ' Store function name
@@ -3332,10 +3332,10 @@ Public Class DataLayer
 
                     ' need to populate a data set
                     ' using data adapter 
-                    daOLEDB = New SqlDataAdapter
+                    daMSSQL = New SqlDataAdapter
 
                     ' assign command to adapter 
-                    daOLEDB.SelectCommand = m_cmd_MSSQL
+                    daMSSQL.SelectCommand = m_cmd_MSSQL
 
                     ' Create a DataSet if it is null
                     If (dsResult Is Nothing) Then
@@ -3358,10 +3358,10 @@ Public Class DataLayer
                     If (m_blnAddPrimaryKey = True) Then
                         ' Add primary key
                         ' Add primary key to the data table
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.AddWithKey
+                        daMSSQL.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     Else
                         ' Don't add primary key.
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.Add
+                        daMSSQL.MissingSchemaAction = MissingSchemaAction.Add
                     End If
 
                     '------------------------------------------------------------------------------------------
@@ -3379,23 +3379,23 @@ Public Class DataLayer
                         'and so on.
                         If (m_blnAddPrimaryKey = True) Then
                             ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                            daMSSQL.FillSchema(dsResult, SchemaType.Mapped)
                         End If
 
                         ' populate 
                         ' Return total records in dsResult
-                        intRtnVal = daOLEDB.Fill(dsResult)
+                        intRtnVal = daMSSQL.Fill(dsResult)
                         '------------------------------------------------------------------------------------------
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
                         If (m_blnAddPrimaryKey = True) Then
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                            daMSSQL.FillSchema(dsResult, SchemaType.Mapped, strTableName)
                         End If
 
                         ' populate
                         ' Return total records in dsResult 
-                        intRtnVal = daOLEDB.Fill(dsResult, strTableName)
+                        intRtnVal = daMSSQL.Fill(dsResult, strTableName)
                     End If
                     '------------------------------------------------------------------------------------------
                 End If
@@ -3408,10 +3408,10 @@ Public Class DataLayer
         Finally
             '----------------------------------------------------------------------
             ' close connection 
-            If daOLEDB IsNot Nothing Then
-                daOLEDB.Dispose()
+            If daMSSQL IsNot Nothing Then
+                daMSSQL.Dispose()
             End If
-            daOLEDB = Nothing
+            daMSSQL = Nothing
 
 
             If (cnn IsNot Nothing) Then
@@ -3606,7 +3606,7 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Dim cnn As OdbcConnection = Nothing ' the connection
 
-        Dim daOLEDB As OdbcDataAdapter = Nothing ' the data adapter
+        Dim daODBC As OdbcDataAdapter = Nothing ' the data adapter
 
         '----------------------------------------------------------------------
         ' Store function name
@@ -3644,10 +3644,10 @@ Public Class DataLayer
 
                     ' need to populate a data set
                     ' using data adapter 
-                    daOLEDB = New OdbcDataAdapter
+                    daODBC = New OdbcDataAdapter
 
                     ' assign command to adapter 
-                    daOLEDB.SelectCommand = m_cmd_ODBC
+                    daODBC.SelectCommand = m_cmd_ODBC
 
                     ' Create a DataSet if it is null
                     If (dsResult Is Nothing) Then
@@ -3670,10 +3670,10 @@ Public Class DataLayer
                     If (m_blnAddPrimaryKey = True) Then
                         ' Add primary key
                         ' Add primary key to the data table
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.AddWithKey
+                        daODBC.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     Else
                         ' Don't add primary key.
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.Add
+                        daODBC.MissingSchemaAction = MissingSchemaAction.Add
                     End If
 
                     '------------------------------------------------------------------------------------------
@@ -3691,23 +3691,23 @@ Public Class DataLayer
                         'and so on.
                         If (m_blnAddPrimaryKey = True) Then
                             ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                            daODBC.FillSchema(dsResult, SchemaType.Mapped)
                         End If
 
                         ' populate 
                         ' Return total records in dsResult
-                        intRtnVal = daOLEDB.Fill(dsResult)
+                        intRtnVal = daODBC.Fill(dsResult)
                         '------------------------------------------------------------------------------------------
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
                         If (m_blnAddPrimaryKey = True) Then
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                            daODBC.FillSchema(dsResult, SchemaType.Mapped, strTableName)
                         End If
 
                         ' populate
                         ' Return total records in dsResult 
-                        intRtnVal = daOLEDB.Fill(dsResult, strTableName)
+                        intRtnVal = daODBC.Fill(dsResult, strTableName)
                     End If
                     '------------------------------------------------------------------------------------------
                 End If
@@ -3721,10 +3721,10 @@ Public Class DataLayer
 
             '----------------------------------------------------------------------
             ' close connection 
-            If daOLEDB IsNot Nothing Then
-                daOLEDB.Dispose()
+            If daODBC IsNot Nothing Then
+                daODBC.Dispose()
             End If
-            daOLEDB = Nothing
+            daODBC = Nothing
 
 
             If (cnn IsNot Nothing) Then
@@ -3763,7 +3763,7 @@ Public Class DataLayer
         '----------------------------------------------------------------------
         Dim cnn As OracleConnection = Nothing ' the connection
 
-        Dim daOLEDB As OracleDataAdapter = Nothing ' the data adapter
+        Dim daORACLE As OracleDataAdapter = Nothing ' the data adapter
 
         '----------------------------------------------------------------------
         ' Store function name
@@ -3800,10 +3800,10 @@ Public Class DataLayer
                 Else
                     ' need to populate a data set
                     ' using data adapter 
-                    daOLEDB = New OracleDataAdapter
+                    daORACLE = New OracleDataAdapter
 
                     ' assign command to adapter 
-                    daOLEDB.SelectCommand = m_cmd_ORACLE
+                    daORACLE.SelectCommand = m_cmd_ORACLE
 
                     ' Create a DataSet if it is null
                     If (dsResult Is Nothing) Then
@@ -3826,10 +3826,10 @@ Public Class DataLayer
                     If (m_blnAddPrimaryKey = True) Then
                         ' Add primary key
                         ' Add primary key to the data table
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.AddWithKey
+                        daORACLE.MissingSchemaAction = MissingSchemaAction.AddWithKey
                     Else
                         ' Don't add primary key.
-                        daOLEDB.MissingSchemaAction = MissingSchemaAction.Add
+                        daORACLE.MissingSchemaAction = MissingSchemaAction.Add
                     End If
 
                     '------------------------------------------------------------------------------------------
@@ -3847,23 +3847,23 @@ Public Class DataLayer
                         'and so on.
                         If (m_blnAddPrimaryKey = True) Then
                             ' FillSchema also sets the primary key, so it runs only with AddPrimaryKey.
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped)
+                            daORACLE.FillSchema(dsResult, SchemaType.Mapped)
                         End If
 
                         ' populate 
                         ' Return total records in dsResult
-                        intRtnVal = daOLEDB.Fill(dsResult)
+                        intRtnVal = daORACLE.Fill(dsResult)
                         '------------------------------------------------------------------------------------------
                     Else
                         ' As the name of the table filled and return to dsResult
                         ' fill schema
                         If (m_blnAddPrimaryKey = True) Then
-                            daOLEDB.FillSchema(dsResult, SchemaType.Mapped, strTableName)
+                            daORACLE.FillSchema(dsResult, SchemaType.Mapped, strTableName)
                         End If
 
                         ' populate
                         ' Return total records in dsResult 
-                        intRtnVal = daOLEDB.Fill(dsResult, strTableName)
+                        intRtnVal = daORACLE.Fill(dsResult, strTableName)
                     End If
                     '------------------------------------------------------------------------------------------
                 End If
@@ -3877,10 +3877,10 @@ Public Class DataLayer
 
             '----------------------------------------------------------------------
             ' close connection 
-            If daOLEDB IsNot Nothing Then
-                daOLEDB.Dispose()
+            If daORACLE IsNot Nothing Then
+                daORACLE.Dispose()
             End If
-            daOLEDB = Nothing
+            daORACLE = Nothing
 
 
             If (cnn IsNot Nothing) Then
