@@ -4263,7 +4263,7 @@ Public Class DataLayer
         '
         ' Returns: strStoredPorcedure with "{?= CALL proc_name}"
         '----------------------------------------------------------------------
-        Dim blnHasOutputParms As Boolean
+        Dim blnHasReturnValue As Boolean
         ' Rewrites a bare procedure name into the ODBC call escape form that the ODBC driver needs
         ' to run a stored procedure. ODBC placeholders are positional, so the "?" marks stand for
         ' the entries of m_ar_ODBC_Parms in array order, and that order must match the procedure's
@@ -4273,7 +4273,7 @@ Public Class DataLayer
         Dim strStoredProcedure As String = ""
         ' The count starts at 0, so a Nothing array gives a call escape with no parameter list.
         intParmsCnt = 0
-        blnHasOutputParms = False
+        blnHasReturnValue = False
 
         '----------------------------------------------------------------------
         ' Store the function name
@@ -4289,7 +4289,7 @@ Public Class DataLayer
                     ' The loop stops at the first ReturnValue parameter, so at most one "? = "
                     ' prefix is emitted, however many ReturnValue entries the array holds.
                     If (m_ar_ODBC_Parms(intIdx).Direction = ParameterDirection.ReturnValue) Then
-                        blnHasOutputParms = True
+                        blnHasReturnValue = True
                         Exit For
                     End If
                 Next
@@ -4302,7 +4302,7 @@ Public Class DataLayer
 
                 ' If the stored procedure have a return parameters then stored procedure
                 ' name must be prepended with a '?= ' ( ie.  {?=CALL procedure_name} )
-                If (blnHasOutputParms = True) Then
+                If (blnHasReturnValue = True) Then
                     ' The return value takes one of the counted parameters, so one fewer "?" goes
                     ' inside the parentheses. With three parameters, one of them a ReturnValue,
                     ' and the name GetOrder, the result is "{? = CALL GetOrder (?, ?)}".
