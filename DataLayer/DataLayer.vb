@@ -361,22 +361,22 @@ Public Class DataLayer
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
             Driver = Driver.Trim()
-            Me.m_strDrv = Driver.ToString
+            Me.m_strDrv = Driver
 
             Provider = Provider.Trim()
-            Me.m_strProvider = Provider.ToString
+            Me.m_strProvider = Provider
 
             ServerName = ServerName.Trim()
-            Me.m_strSvr = ServerName.ToString
+            Me.m_strSvr = ServerName
 
             UserID = UserID.Trim()
-            Me.m_strUsr = UserID.ToString
+            Me.m_strUsr = UserID
 
             UserPassword.Trim()
-            Me.m_strPwd = UserPassword.ToString
+            Me.m_strPwd = UserPassword
 
             ConnectDB = ConnectDB.Trim()
-            Me.m_strDB = ConnectDB.ToString
+            Me.m_strDB = ConnectDB
 
             ' A timeout of zero or less keeps the default of 30 from InitializeVal. An omitted
             ' argument gives 60.
@@ -396,17 +396,17 @@ Public Class DataLayer
             Me.m_blnEncrypt = UseEncryption
 
             Protocol = Protocol.Trim()
-            Me.m_strProtocol = Protocol.ToString
+            Me.m_strProtocol = Protocol
 
             Me.m_blnExclusiveMode = UseExclusiveMode
 
             Me.m_intMSAccessOpenMode = OpenMode
 
             FileExtension = FileExtension.Trim()
-            Me.m_strFileExtension = FileExtension.ToString
+            Me.m_strFileExtension = FileExtension
 
             UserDefinedConnectString.Trim()
-            Me.m_strUserDefinedString = UserDefinedConnectString.ToString
+            Me.m_strUserDefinedString = UserDefinedConnectString
 
             Me.m_blnAddPrimaryKey = AddPrimaryKey
 
@@ -473,22 +473,22 @@ Public Class DataLayer
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
             Driver = Driver.Trim()
-            Me.m_strDrv = Driver.ToString
+            Me.m_strDrv = Driver
 
             Provider = Provider.Trim()
-            Me.m_strProvider = Provider.ToString
+            Me.m_strProvider = Provider
 
             ServerName = ServerName.Trim()
-            Me.m_strSvr = ServerName.ToString
+            Me.m_strSvr = ServerName
 
             UserID = UserID.Trim()
-            Me.m_strUsr = UserID.ToString
+            Me.m_strUsr = UserID
 
             UserPassword.Trim()
-            Me.m_strPwd = UserPassword.ToString
+            Me.m_strPwd = UserPassword
 
             ConnectDB = ConnectDB.Trim()
-            Me.m_strDB = ConnectDB.ToString
+            Me.m_strDB = ConnectDB
 
             If ConnectionTimeOut > 0 Then
                 Me.m_intCnnTimeOut = ConnectionTimeOut
@@ -587,7 +587,7 @@ Public Class DataLayer
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             UserDefinedConnectString.Trim()
-            Me.m_strUserDefinedString = UserDefinedConnectString.ToString
+            Me.m_strUserDefinedString = UserDefinedConnectString
 
             If ConnectionTimeOut > 0 Then
                 Me.m_intCnnTimeOut = ConnectionTimeOut
@@ -812,22 +812,22 @@ Public Class DataLayer
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
             Driver = Driver.Trim()
-            Me.m_strDrv = Driver.ToString
+            Me.m_strDrv = Driver
 
             Provider = Provider.Trim()
-            Me.m_strProvider = Provider.ToString
+            Me.m_strProvider = Provider
 
             ServerName = ServerName.Trim()
-            Me.m_strSvr = ServerName.ToString
+            Me.m_strSvr = ServerName
 
             UserID = UserID.Trim()
-            Me.m_strUsr = UserID.ToString
+            Me.m_strUsr = UserID
 
             UserPassword.Trim()
-            Me.m_strPwd = UserPassword.ToString
+            Me.m_strPwd = UserPassword
 
             ConnectDB = ConnectDB.Trim()
-            Me.m_strDB = ConnectDB.ToString
+            Me.m_strDB = ConnectDB
 
             ' A timeout of zero or less keeps the current value.
             If ConnectionTimeOut > 0 Then
@@ -846,17 +846,17 @@ Public Class DataLayer
             Me.m_blnEncrypt = UseEncryption
 
             Protocol = Protocol.Trim()
-            Me.m_strProtocol = Protocol.ToString
+            Me.m_strProtocol = Protocol
 
             Me.m_blnExclusiveMode = UseExclusiveMode
 
             Me.m_intMSAccessOpenMode = OpenMode
 
             FileExtension = FileExtension.Trim()
-            Me.m_strFileExtension = FileExtension.ToString
+            Me.m_strFileExtension = FileExtension
 
             UserDefinedConnectString.Trim()
-            Me.m_strUserDefinedString = UserDefinedConnectString.ToString
+            Me.m_strUserDefinedString = UserDefinedConnectString
 
             Me.m_blnAddPrimaryKey = AddPrimaryKey
 
@@ -919,22 +919,22 @@ Public Class DataLayer
             Me.m_enumCnnDBOpt = ConnectDBOpt
 
             Driver = Driver.Trim()
-            Me.m_strDrv = Driver.ToString
+            Me.m_strDrv = Driver
 
             Provider = Provider.Trim()
-            Me.m_strProvider = Provider.ToString
+            Me.m_strProvider = Provider
 
             ServerName = ServerName.Trim()
-            Me.m_strSvr = ServerName.ToString
+            Me.m_strSvr = ServerName
 
             UserID = UserID.Trim()
-            Me.m_strUsr = UserID.ToString
+            Me.m_strUsr = UserID
 
             UserPassword.Trim()
-            Me.m_strPwd = UserPassword.ToString
+            Me.m_strPwd = UserPassword
 
             ConnectDB = ConnectDB.Trim()
-            Me.m_strDB = ConnectDB.ToString
+            Me.m_strDB = ConnectDB
 
             If ConnectionTimeOut > 0 Then
                 Me.m_intCnnTimeOut = ConnectionTimeOut
@@ -1026,7 +1026,7 @@ Public Class DataLayer
             Me.m_blnClearDataTable = ClearDataTableIfExists
 
             UserDefinedConnectString.Trim()
-            Me.m_strUserDefinedString = UserDefinedConnectString.ToString
+            Me.m_strUserDefinedString = UserDefinedConnectString
 
             If ConnectionTimeOut > 0 Then
                 Me.m_intCnnTimeOut = ConnectionTimeOut
@@ -1064,7 +1064,7 @@ Public Class DataLayer
 
             ' Assigning Nothing makes the Trim call above throw. The setter has no handler, so the
             ' exception reaches the caller.
-            Me.m_strErrLogFile = Value.ToString()
+            Me.m_strErrLogFile = Value
 
         End Set
 
