@@ -216,17 +216,17 @@ Public Class OpenDBConnection
             m_enumCnnDBOpt = ConnectDBOpt
 
             Driver = Driver.Trim()
-            m_strDrv = Driver.ToString
+            m_strDrv = Driver
             Provider = Provider.Trim()
-            m_strProvider = Provider.ToString
+            m_strProvider = Provider
             ServerName = ServerName.Trim()
-            m_strSvr = ServerName.ToString
+            m_strSvr = ServerName
             UserID = UserID.Trim()
-            m_strUsr = UserID.ToString
+            m_strUsr = UserID
             UserPassword.Trim()
-            m_strPwd = UserPassword.ToString
+            m_strPwd = UserPassword
             ConnectDB = ConnectDB.Trim()
-            m_strDB = ConnectDB.ToString
+            m_strDB = ConnectDB
             ' A timeout of 0 or below is ignored, so the default of 60 from InitializeVal
             ' stays in place.
             If ConnectionTimeOut > 0 Then
@@ -241,19 +241,19 @@ Public Class OpenDBConnection
             m_blnPersistSecurity = PersistSecurity
             m_blnEncrypt = UseEncryption
             Protocol = Protocol.Trim()
-            m_strProtocol = Protocol.ToString
+            m_strProtocol = Protocol
             m_blnExclusiveMode = UseExclusiveMode
             m_intMSAccessOpenMode = OpenMode
 
             FileExtension = FileExtension.Trim()
-            m_strFileExtension = FileExtension.ToString
+            m_strFileExtension = FileExtension
 
             UserDefinedConnectString.Trim()
             ' An empty user-defined string leaves the flag False, so OpenConnection builds the
             ' connection string from the separate fields instead.
-            If Not UserDefinedConnectString.ToString = String.Empty And _
-                    Not UserDefinedConnectString.ToString = Nothing Then
-                m_strUserDefinedString = UserDefinedConnectString.ToString
+            If Not UserDefinedConnectString = String.Empty And _
+                    Not UserDefinedConnectString = Nothing Then
+                m_strUserDefinedString = UserDefinedConnectString
                 m_blnUserDefinedString = True
             End If
 
@@ -309,17 +309,17 @@ Public Class OpenDBConnection
             m_enumCnnDBOpt = ConnectDBOpt
 
             Driver = Driver.Trim()
-            m_strDrv = Driver.ToString
+            m_strDrv = Driver
             Provider = Provider.Trim()
-            m_strProvider = Provider.ToString
+            m_strProvider = Provider
             ServerName = ServerName.Trim()
-            m_strSvr = ServerName.ToString
+            m_strSvr = ServerName
             UserID = UserID.Trim()
-            m_strUsr = UserID.ToString
+            m_strUsr = UserID
             UserPassword.Trim()
-            m_strPwd = UserPassword.ToString
+            m_strPwd = UserPassword
             ConnectDB = ConnectDB.Trim()
-            m_strDB = ConnectDB.ToString
+            m_strDB = ConnectDB
 
         Catch ex As Exception
             Call ClassErrorHandle(ex, "New_Separate_No_Optional")
@@ -392,9 +392,9 @@ Public Class OpenDBConnection
             m_strErrLogFile = ErrLogFile
 
             UserDefinedConnectString.Trim()
-            If Not UserDefinedConnectString.ToString = String.Empty And _
-                    Not UserDefinedConnectString.ToString = Nothing Then
-                m_strUserDefinedString = UserDefinedConnectString.ToString
+            If Not UserDefinedConnectString = String.Empty And _
+                    Not UserDefinedConnectString = Nothing Then
+                m_strUserDefinedString = UserDefinedConnectString
                 m_blnUserDefinedString = True
             End If
 
@@ -490,17 +490,17 @@ Public Class OpenDBConnection
             m_enumCnnDBOpt = ConnectDBOpt
 
             Driver = Driver.Trim()
-            m_strDrv = Driver.ToString
+            m_strDrv = Driver
             Provider = Provider.Trim()
-            m_strProvider = Provider.ToString
+            m_strProvider = Provider
             ServerName = ServerName.Trim()
-            m_strSvr = ServerName.ToString
+            m_strSvr = ServerName
             UserID = UserID.Trim()
-            m_strUsr = UserID.ToString
+            m_strUsr = UserID
             UserPassword.Trim()
-            m_strPwd = UserPassword.ToString
+            m_strPwd = UserPassword
             ConnectDB = ConnectDB.Trim()
-            m_strDB = ConnectDB.ToString
+            m_strDB = ConnectDB
             ' A timeout of 0 or below keeps the current value rather than the default, since
             ' InitializeVal is not rerun here.
             If ConnectionTimeOut > 0 Then
@@ -513,19 +513,19 @@ Public Class OpenDBConnection
             m_blnPersistSecurity = PersistSecurity
             m_blnEncrypt = UseEncryption
             Protocol = Protocol.Trim()
-            m_strProtocol = Protocol.ToString
+            m_strProtocol = Protocol
             m_blnExclusiveMode = UseExclusiveMode
             m_intMSAccessOpenMode = OpenMode
 
             FileExtension = FileExtension.Trim()
-            m_strFileExtension = FileExtension.ToString
+            m_strFileExtension = FileExtension
 
             UserDefinedConnectString.Trim()
             ' An empty string here does not clear a user-defined string set earlier. The old
             ' string and the True flag both stay in force.
-            If Not UserDefinedConnectString.ToString = String.Empty And _
-                    Not UserDefinedConnectString.ToString = Nothing Then
-                m_strUserDefinedString = UserDefinedConnectString.ToString
+            If Not UserDefinedConnectString = String.Empty And _
+                    Not UserDefinedConnectString = Nothing Then
+                m_strUserDefinedString = UserDefinedConnectString
                 m_blnUserDefinedString = True
             End If
 
@@ -574,17 +574,17 @@ Public Class OpenDBConnection
             m_enumCnnDBOpt = ConnectDBOpt
 
             Driver = Driver.Trim()
-            m_strDrv = Driver.ToString
+            m_strDrv = Driver
             Provider = Provider.Trim()
-            m_strProvider = Provider.ToString
+            m_strProvider = Provider
             ServerName = ServerName.Trim()
-            m_strSvr = ServerName.ToString
+            m_strSvr = ServerName
             UserID = UserID.Trim()
-            m_strUsr = UserID.ToString
+            m_strUsr = UserID
             UserPassword.Trim()
-            m_strPwd = UserPassword.ToString
+            m_strPwd = UserPassword
             ConnectDB = ConnectDB.Trim()
-            m_strDB = ConnectDB.ToString
+            m_strDB = ConnectDB
 
         Catch ex As Exception
             Call ClassErrorHandle(ex, "ClassParameters_Separate_No_Optional")
@@ -648,9 +648,9 @@ Public Class OpenDBConnection
 
             ' An empty string keeps any user-defined string set earlier.
             UserDefinedConnectString.Trim()
-            If Not UserDefinedConnectString.ToString = String.Empty And _
-                    Not UserDefinedConnectString.ToString = Nothing Then
-                m_strUserDefinedString = UserDefinedConnectString.ToString
+            If Not UserDefinedConnectString = String.Empty And _
+                    Not UserDefinedConnectString = Nothing Then
+                m_strUserDefinedString = UserDefinedConnectString
                 m_blnUserDefinedString = True
             End If
 
@@ -689,7 +689,7 @@ Public Class OpenDBConnection
             ' Unlike the other string setters, this one has no Try, so a Nothing value throws
             ' straight to the caller.
             Value = Value.Trim()
-            m_strErrLogFile = Value.ToString
+            m_strErrLogFile = Value
         End Set
     End Property
 
@@ -1076,7 +1076,7 @@ Public Class OpenDBConnection
                 ' Assigning an empty string is silently ignored, so this property cannot
                 ' switch back to the built-up connection string. A Nothing value throws at
                 ' Trim and is handled as error -1.
-                If Not Value.ToString = String.Empty And Not Value.ToString = Nothing Then
+                If Not Value = String.Empty And Not Value = Nothing Then
                     m_strUserDefinedString = Value
                     ' The flag stays True until InitializeVal runs.
                     m_blnUserDefinedString = True
@@ -1172,7 +1172,7 @@ Public Class OpenDBConnection
             ' A field holding Nothing would throw at Trim. The Try in the calling function
             ' catches that and the code becomes -1 instead of a validation code.
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1180,7 +1180,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1190,7 +1190,7 @@ Public Class OpenDBConnection
         ' missing.
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1198,7 +1198,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1220,7 +1220,7 @@ Public Class OpenDBConnection
         ' Checks run in the order server, database, user. The password may be empty here.
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1228,7 +1228,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1236,7 +1236,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1260,7 +1260,7 @@ Public Class OpenDBConnection
         ' user.
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1268,7 +1268,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1276,7 +1276,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1284,7 +1284,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1306,7 +1306,7 @@ Public Class OpenDBConnection
         ' The .NET SQL client needs no driver. It checks server, database and user.
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1314,7 +1314,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1322,7 +1322,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1345,21 +1345,21 @@ Public Class OpenDBConnection
         ' Checks run in the order driver, database, user.
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
         End If
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
         End If
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1382,14 +1382,14 @@ Public Class OpenDBConnection
         ' builder.
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
         End If
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1411,7 +1411,7 @@ Public Class OpenDBConnection
         ' FoxPro over ODBC needs only a driver and a database path.
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1419,7 +1419,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1440,7 +1440,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1448,7 +1448,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1471,7 +1471,7 @@ Public Class OpenDBConnection
         ' Excel over ODBC needs a driver and the workbook path from the database field.
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1479,7 +1479,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1502,7 +1502,7 @@ Public Class OpenDBConnection
 
         ' The database file is the only required setting for this option.
         m_strDB.Trim()
-        If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+        If m_strDB = "" Or m_strDB = Nothing Then
             blnValidOK = False
             m_intRtn = -6
         End If
@@ -1523,7 +1523,7 @@ Public Class OpenDBConnection
         ' MySQL over OLE DB checks in the order server, database, user.
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1531,7 +1531,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1539,7 +1539,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1561,7 +1561,7 @@ Public Class OpenDBConnection
         ' MySQL over ODBC checks in the order driver, server, database, user.
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1569,7 +1569,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1577,7 +1577,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1585,7 +1585,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1609,7 +1609,7 @@ Public Class OpenDBConnection
         ' is not used by the builder for this option.
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1617,7 +1617,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1641,7 +1641,7 @@ Public Class OpenDBConnection
         ' checked nor sent.
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1649,7 +1649,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1657,7 +1657,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1679,7 +1679,7 @@ Public Class OpenDBConnection
         ' The .NET Oracle client needs a server and a user. The password may be empty.
         If blnValidOK Then
             m_strSvr.Trim()
-            If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
+            If m_strSvr = "" Or m_strSvr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -4
             End If
@@ -1687,7 +1687,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strUsr.Trim()
-            If m_strUsr.ToString = "" Or m_strUsr.ToString = Nothing Then
+            If m_strUsr = "" Or m_strUsr = Nothing Then
                 blnValidOK = False
                 m_intRtn = -5
             End If
@@ -1709,7 +1709,7 @@ Public Class OpenDBConnection
         ' A text source needs a driver and a folder path taken from the database field.
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1717,7 +1717,7 @@ Public Class OpenDBConnection
 
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1740,7 +1740,7 @@ Public Class OpenDBConnection
         ' are optional.
         If blnValidOK Then
             m_strDB.Trim()
-            If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+            If m_strDB = "" Or m_strDB = Nothing Then
                 blnValidOK = False
                 m_intRtn = -6
             End If
@@ -1760,7 +1760,7 @@ Public Class OpenDBConnection
         m_strUserDefinedString.Trim()
         ' Error -7 is set here only if the string is empty. OpenConnection calls this only
         ' when the flag is True, and the flag is set only for non-empty strings.
-        If m_strUserDefinedString.ToString = "" Or m_strUserDefinedString.ToString = Nothing Then
+        If m_strUserDefinedString = "" Or m_strUserDefinedString = Nothing Then
             m_intRtn = -7
         End If
 
@@ -1781,7 +1781,7 @@ Public Class OpenDBConnection
         ' default for it.
         If blnValidOK Then
             m_strProvider.Trim()
-            If m_strProvider.ToString = "" Or m_strProvider.ToString = Nothing Then
+            If m_strProvider = "" Or m_strProvider = Nothing Then
                 blnValidOK = False
                 m_intRtn = -8
             End If
@@ -1795,8 +1795,8 @@ Public Class OpenDBConnection
             ' The -9 code fires only when both server and database are empty, so either one
             ' alone satisfies this check. The builder then picks the keys from whichever of
             ' the two is present.
-            If (m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing) AndAlso _
-                (m_strDB.ToString = "" Or m_strDB.ToString = Nothing) Then
+            If (m_strSvr = "" Or m_strSvr = Nothing) AndAlso _
+                (m_strDB = "" Or m_strDB = Nothing) Then
                 blnValidOK = False
                 m_intRtn = -9
             End If
@@ -1819,7 +1819,7 @@ Public Class OpenDBConnection
         ' the builder.
         If blnValidOK Then
             m_strDrv.Trim()
-            If m_strDrv.ToString = "" Or m_strDrv.ToString = Nothing Then
+            If m_strDrv = "" Or m_strDrv = Nothing Then
                 blnValidOK = False
                 m_intRtn = -3
             End If
@@ -1830,8 +1830,8 @@ Public Class OpenDBConnection
         If blnValidOK Then
             m_strSvr.Trim()
             m_strDB.Trim()
-            If (m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing) AndAlso _
-                (m_strDB.ToString = "" Or m_strDB.ToString = Nothing) Then
+            If (m_strSvr = "" Or m_strSvr = Nothing) AndAlso _
+                (m_strDB = "" Or m_strDB = Nothing) Then
                 blnValidOK = False
                 m_intRtn = -9
             End If
@@ -1917,7 +1917,7 @@ Public Class OpenDBConnection
                     m_strProvider.Trim()
                     ' An empty provider falls back to MSDASQL, which routes the ODBC driver
                     ' through OLE DB.
-                    If m_strProvider.ToString = "" Then
+                    If m_strProvider = "" Then
                         stbConnect.Append("MSDASQL")
                     Else
                         stbConnect.Append(m_strProvider)
@@ -1963,7 +1963,7 @@ Public Class OpenDBConnection
                     ' An empty provider defaults to sqloledb.
                     stbConnect.Append("Provider=")
                     m_strProvider.Trim()
-                    If m_strProvider.ToString = "" Then
+                    If m_strProvider = "" Then
                         stbConnect.Append("sqloledb")
                     Else
                         stbConnect.Append(m_strProvider)
@@ -2042,7 +2042,7 @@ Public Class OpenDBConnection
                     stbConnect.Append("Network Library=")
                     m_strProtocol.Trim()
                     ' An empty protocol defaults to dbmssocn.
-                    If m_strProtocol.ToString = "" Then
+                    If m_strProtocol = "" Then
                         stbConnect.Append("dbmssocn")
                     Else
                         stbConnect.Append(m_strProtocol)
@@ -2101,7 +2101,7 @@ Public Class OpenDBConnection
                     Call Valid_MS_ACCESS_OLEDB()
                     stbConnect.Append("Provider=")
                     m_strProvider.Trim()
-                    If m_strProvider.ToString = "" Then
+                    If m_strProvider = "" Then
                         ' An empty provider defaults to Microsoft.Jet.OLEDB.4.0.
                         stbConnect.Append("Microsoft.Jet.OLEDB.4.0")
                     Else
@@ -2163,7 +2163,7 @@ Public Class OpenDBConnection
                 Case DBCnnOpt.VFP_OLEDB
                     stbConnect.Append("Provider=")
                     ' An empty provider defaults to vfpoledb.1.
-                    If m_strProvider.ToString = "" Then
+                    If m_strProvider = "" Then
                         stbConnect.Append("vfpoledb.1")
                     Else
                         stbConnect.Append(m_strProvider)
@@ -2209,7 +2209,7 @@ Public Class OpenDBConnection
                     Call Valid_MYSQL_OLEDB()
                     stbConnect.Append("Provider=")
                     m_strProvider.Trim()
-                    If m_strProvider.ToString = "" Then
+                    If m_strProvider = "" Then
                         ' An empty provider defaults to MySQLProv.
                         stbConnect.Append("MySQLProv")
                     Else
@@ -2267,7 +2267,7 @@ Public Class OpenDBConnection
                     Call Valid_ORACLE_OLEDB()
                     stbConnect.Append("Provider=")
                     m_strProvider.Trim()
-                    If m_strProvider.ToString = "" Then
+                    If m_strProvider = "" Then
                         ' An empty provider defaults to OraOLEDB.Oracle.
                         stbConnect.Append("OraOLEDB.Oracle")
                     Else
@@ -2319,13 +2319,13 @@ Public Class OpenDBConnection
                     m_strUsr.Trim()
                     ' uid and pwd are added only when they are non-empty, so a DSN can rely on
                     ' credentials stored in its own definition.
-                    If Not m_strUsr.ToString = "" And Not m_strUsr.ToString = Nothing Then
+                    If Not m_strUsr = "" And Not m_strUsr = Nothing Then
                         stbConnect.Append(";uid=")
                         stbConnect.Append(m_strUsr)
                     End If
 
                     m_strPwd.Trim()
-                    If Not m_strPwd.ToString = "" And Not m_strPwd.ToString = Nothing Then
+                    If Not m_strPwd = "" And Not m_strPwd = Nothing Then
                         stbConnect.Append(";pwd=")
                         stbConnect.Append(m_strPwd)
                     End If
@@ -2346,7 +2346,7 @@ Public Class OpenDBConnection
                     stbConnect.Append("asc,csv,tab,txt")
                     m_strFileExtension.Trim()
                     ' An empty FileExtension adds nothing, so the list ends at txt.
-                    If Not m_strFileExtension.ToString = "" And Not m_strFileExtension = Nothing Then
+                    If Not m_strFileExtension = "" And Not m_strFileExtension = Nothing Then
                         stbConnect.Append(",")
                         stbConnect.Append(m_strFileExtension)
                     End If
@@ -2369,8 +2369,8 @@ Public Class OpenDBConnection
                     ' file-based form. With a server, server= is used and database= is added
                     ' only when a database is given. Valid_ODBC has already ensured at least
                     ' one of the two is set.
-                    If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
-                        If Not m_strDB.ToString = "" And Not m_strDB.ToString = Nothing Then
+                    If m_strSvr = "" Or m_strSvr = Nothing Then
+                        If Not m_strDB = "" And Not m_strDB = Nothing Then
                             stbConnect.Append(";dbq=")
                             stbConnect.Append(m_strDB)
                         End If
@@ -2378,7 +2378,7 @@ Public Class OpenDBConnection
                         stbConnect.Append(";server=")
                         stbConnect.Append(m_strSvr)
                         m_strDB.Trim()
-                        If Not m_strDB.ToString = "" And Not m_strDB.ToString = Nothing Then
+                        If Not m_strDB = "" And Not m_strDB = Nothing Then
                             stbConnect.Append(";database=")
                             stbConnect.Append(m_strDB)
                         End If
@@ -2386,12 +2386,12 @@ Public Class OpenDBConnection
                     m_strUsr.Trim()
                     ' An empty user is left out, so drivers that take no login still receive a
                     ' valid string.
-                    If Not m_strUsr.ToString = "" And Not m_strUsr.ToString = Nothing Then
+                    If Not m_strUsr = "" And Not m_strUsr = Nothing Then
                         stbConnect.Append(";uid=")
                         stbConnect.Append(m_strUsr)
                     End If
                     m_strPwd.Trim()
-                    If Not m_strPwd.ToString = "" And Not m_strPwd.ToString = Nothing Then
+                    If Not m_strPwd = "" And Not m_strPwd = Nothing Then
                         stbConnect.Append(";pwd=")
                         stbConnect.Append(m_strPwd)
                     End If
@@ -2409,19 +2409,19 @@ Public Class OpenDBConnection
                     ' becomes Data Source. With only a server, the server becomes Data Source.
                     ' With both, they go out as Server and Database. For example, server "s1"
                     ' with database "d1" gives "Provider=p;Server=s1;Database=d1".
-                    If m_strSvr.ToString = "" Or m_strSvr.ToString = Nothing Then
-                        If Not m_strDB.ToString = "" And Not m_strDB.ToString = Nothing Then
+                    If m_strSvr = "" Or m_strSvr = Nothing Then
+                        If Not m_strDB = "" And Not m_strDB = Nothing Then
                             stbConnect.Append(";Data Source=")
                             stbConnect.Append(m_strDB)
                         End If
                     Else
-                        If m_strDB.ToString = "" Or m_strDB.ToString = Nothing Then
+                        If m_strDB = "" Or m_strDB = Nothing Then
                             stbConnect.Append(";Data Source=")
                             stbConnect.Append(m_strSvr)
                         Else
                             stbConnect.Append(";Server=")
                             stbConnect.Append(m_strSvr)
-                            If Not m_strDB.ToString = "" And Not m_strDB.ToString = Nothing Then
+                            If Not m_strDB = "" And Not m_strDB = Nothing Then
                                 stbConnect.Append(";Database=")
                                 stbConnect.Append(m_strDB)
                             End If
@@ -2430,14 +2430,14 @@ Public Class OpenDBConnection
                     ' User and password are appended after whichever data source keys were
                     ' chosen above.
                     m_strUsr.Trim()
-                    If Not m_strUsr.ToString = "" And Not m_strUsr.ToString = Nothing Then
+                    If Not m_strUsr = "" And Not m_strUsr = Nothing Then
                         stbConnect.Append(";User Id=")
                         stbConnect.Append(m_strUsr)
                     End If
                     m_strPwd.Trim()
                     ' An empty password is left out entirely rather than sent as an empty
                     ' value.
-                    If Not m_strPwd.ToString = "" And Not m_strPwd.ToString = Nothing Then
+                    If Not m_strPwd = "" And Not m_strPwd = Nothing Then
                         stbConnect.Append(";Password=")
                         stbConnect.Append(m_strPwd)
                     End If
