@@ -2205,7 +2205,7 @@ Public Class OpenDBConnection
                     ' names.
                     stbConnect.Append(";Extended Properties=""Excel 8.0;HDR=Yes;"";")
                 ' Server, database and user have been checked before this point.
-                Case DBCnnOpt.Mysql_OLEDB
+                Case DBCnnOpt.MYSQL_OLEDB
                     Call Valid_MYSQL_OLEDB()
                     stbConnect.Append("Provider=")
                     m_strProvider.Trim()
@@ -2238,7 +2238,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(m_intCnnTimeOut)
                 ' The driver, server, database and user have all been checked before this
                 ' point.
-                Case DBCnnOpt.Mysql_ODBC
+                Case DBCnnOpt.MYSQL_ODBC
                     Call Valid_MYSQL_ODBC()
                     ' The driver name is wrapped in braces, as for the other ODBC options.
                     stbConnect.Append("Driver={")
@@ -2296,7 +2296,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(";pwd=")
                     stbConnect.Append(m_strPwd)
                 ' Server and user have been checked before this point.
-                Case DBCnnOpt.Oracle_Client
+                Case DBCnnOpt.ORACLE_CLIENT
                     Call Valid_ORACLE_CLIENT()
                     ' The server value is used as the Oracle Data Source. No port or database
                     ' name is added.
