@@ -1137,7 +1137,7 @@ Public Class OpenDBConnection
         m_objException = Nothing
         ' 60 is the timeout written into the strings that carry a connect timeout key, and it
         ' is set on the ODBC connection object.
-        m_intCnnTimeOut = 60 'set to class default time out
+        m_intCnnTimeOut = cintDefaultTimeOutVal 'set to class default time out
         m_strErrorSource = ""
         ' 0 means no explicit port. The builder then appends 1433 for the SQL Server options
         ' and 3306 for the MySQL options.
@@ -1933,7 +1933,7 @@ Public Class OpenDBConnection
                     ' "db01" with port 0 gives "server=db01,1433", and with port 1500 it gives
                     ' "server=db01,1500".
                     If m_lngPortNo = 0 Then
-                        stbConnect.Append(1433L)
+                        stbConnect.Append(clngMSSQLPortNo)
                     Else
                         stbConnect.Append(m_lngPortNo)
                     End If
@@ -1972,7 +1972,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(m_strSvr)
                     stbConnect.Append(",")
                     If m_lngPortNo = 0 Then
-                        stbConnect.Append(1433L)
+                        stbConnect.Append(clngMSSQLPortNo)
                     Else
                         stbConnect.Append(m_lngPortNo)
                     End If
@@ -2012,7 +2012,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(m_strSvr)
                     stbConnect.Append(",")
                     If m_lngPortNo = 0 Then
-                        stbConnect.Append(1433L)
+                        stbConnect.Append(clngMSSQLPortNo)
                     Else
                         stbConnect.Append(m_lngPortNo)
                     End If
@@ -2051,7 +2051,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(m_strSvr)
                     stbConnect.Append(",")
                     If m_lngPortNo = 0 Then
-                        stbConnect.Append(1433L)
+                        stbConnect.Append(clngMSSQLPortNo)
                     Else
                         stbConnect.Append(m_lngPortNo)
                     End If
@@ -2119,7 +2119,7 @@ Public Class OpenDBConnection
                     ' An open mode of 0 is sent as 3. Any other value, including a negative
                     ' one, is sent unchanged.
                     If m_intMSAccessOpenMode = 0 Then
-                        stbConnect.Append(3)
+                        stbConnect.Append(cintAccessReadWrite)
                     Else
                         stbConnect.Append(m_intMSAccessOpenMode)
                     End If
@@ -2224,7 +2224,7 @@ Public Class OpenDBConnection
                     If m_lngPortNo = 0 Then
                         ' Port 0 gives the MySQL default 3306. For example, server "m1" gives
                         ' "server=m1;Port=3306".
-                        stbConnect.Append(3306L)
+                        stbConnect.Append(clngMYSQLPortNo)
                     Else
                         stbConnect.Append(m_lngPortNo)
                     End If
@@ -2248,7 +2248,7 @@ Public Class OpenDBConnection
                     stbConnect.Append(m_strSvr)
                     stbConnect.Append(";Port=")
                     If m_lngPortNo = 0 Then
-                        stbConnect.Append(3306L)
+                        stbConnect.Append(clngMYSQLPortNo)
                     Else
                         stbConnect.Append(m_lngPortNo)
                     End If
@@ -2534,7 +2534,7 @@ Public Class OpenDBConnection
             strConnectString.Trim()
             ' The connection is opened only while m_intRtn is still 0, that is when this call
             ' found nothing missing.
-            If m_intRtn = 0 Then
+            If m_intRtn = m_cintDefaultErrorVal Then
                 ' The SqlClient overload does not set ConnectionTimeout separately; only the
                 ' connect timeout key in the string applies.
                 cn = New SqlClient.SqlConnection
@@ -2608,7 +2608,7 @@ Public Class OpenDBConnection
             ' Same check as the SqlClient overload: the code, not the string, decides whether
             ' to open.
             strConnectString.Trim()
-            If m_intRtn = 0 Then
+            If m_intRtn = m_cintDefaultErrorVal Then
                 cn = New OleDbConnection
                 cn.ConnectionString = strConnectString
                 ' A connection is created only after the string has been built and m_intRtn is
@@ -2672,7 +2672,7 @@ Public Class OpenDBConnection
             ' Same check as the SqlClient overload: the code, not the string, decides whether
             ' to open.
             strConnectString.Trim()
-            If m_intRtn = 0 Then
+            If m_intRtn = m_cintDefaultErrorVal Then
                 cn = New System.Data.Odbc.OdbcConnection
                 cn.ConnectionString = strConnectString
                 ' Only the ODBC overload copies m_intCnnTimeOut onto the connection object.
@@ -2738,7 +2738,7 @@ Public Class OpenDBConnection
             ' to open.
             strConnectString.Trim()
             ' Open runs only while m_intRtn is still 0.
-            If m_intRtn = 0 Then
+            If m_intRtn = m_cintDefaultErrorVal Then
                 cn = New OracleConnection
                 ' The string may come from any DBCnnOpt option, so a mismatched option reaches
                 ' the provider and fails only at Open.
