@@ -178,7 +178,7 @@ Public Class DataLayer
     Private Const m_cintDefaultErrorVal As Integer = 0
     ''' <summary>
     ''' This is the failure code stored in m_intRtn. m_cintDefaultErrorVal (0) means success, and it
-    ''' also serves as the zero for the parameter counter and the option enum.
+    ''' also serves as the zero for the parameter counter.
     ''' </summary>
     Private Const m_cintMaxErrorVal As Integer = -1
 
@@ -651,7 +651,7 @@ Public Class DataLayer
 
         '----------------------------------------------------------------------
         ' Now turn off property vars.
-        Me.m_enumCnnDBOpt = CType(m_cintDefaultErrorVal, DBCnnOpt)
+        Me.m_enumCnnDBOpt = DBCnnOpt.NIL
 
     End Sub        ' end of the Sub Class_Terminate()
 
@@ -699,7 +699,7 @@ Public Class DataLayer
         ' LastErr starts at 0, so a new instance reports success until something fails.
         Me.m_intRtn = m_cintDefaultErrorVal
 
-        Me.m_enumCnnDBOpt = CType(m_cintDefaultErrorVal, DBCnnOpt)
+        Me.m_enumCnnDBOpt = DBCnnOpt.NIL
 
         Me.m_strDrv = ""
         Me.m_strSvr = ""
