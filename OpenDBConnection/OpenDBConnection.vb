@@ -175,7 +175,7 @@ Public Class OpenDBConnection
     ''' <param name="PersistSecurity">the Database connection persist security flag.</param>
     ''' <param name="UseEncryption">the Database connection encrypt flag.</param>
     ''' <param name="Protocol">the Database network library information.</param>
-    ''' <param name="UseExclusiveMode">the Database network exgezclusive mode.</param>
+    ''' <param name="UseExclusiveMode">the Database network exclusive mode.</param>
     ''' <param name="OpenMode">the Database connection open mode.</param>
     ''' <param name="FileExtension">the Database file extension.</param>
     ''' <param name="UserDefinedConnectString">the Database user defined connection string.</param>
@@ -450,7 +450,7 @@ Public Class OpenDBConnection
     ''' <param name="PersistSecurity">the Database connection persist security flag.</param>
     ''' <param name="UseEncryption">the Database connection encrypt flag.</param>
     ''' <param name="Protocol">the Database network library information.</param>
-    ''' <param name="UseExclusiveMode">the Database network exgezclusive mode.</param>
+    ''' <param name="UseExclusiveMode">the Database network exclusive mode.</param>
     ''' <param name="OpenMode">the Database connection open mode.</param>
     ''' <param name="FileExtension">the Database file extension.</param>
     ''' <param name="UserDefinedConnectString">the Database user defined connection string.</param>
