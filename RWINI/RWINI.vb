@@ -87,7 +87,6 @@ Public Class RWINI
         Dim sr As StreamReader = Nothing
         Dim strOneLine As String
         Dim strSectName As String = ""
-        Dim exUseObj As Exception
         Try
             ' If the file is missing, nothing is reported and the tables from any earlier load
             ' stay in place.
@@ -104,10 +103,9 @@ Public Class RWINI
                 End While
             End If
         Catch exi As Exception
-            exUseObj = exi
             ' Only the first exception is kept, while the error code is overwritten by each later
             ' failure and is never reset after construction.
-            If (m_ExObj Is Nothing) Then m_ExObj = exUseObj
+            If (m_ExObj Is Nothing) Then m_ExObj = exi
             m_intErrCode = -1
         Finally
             If Not (sr Is Nothing) Then sr.Close()
@@ -116,7 +114,6 @@ Public Class RWINI
 
     Private Function BuildSectName(ByVal strVal As String) As String
         Dim strSectName As String = ""
-        Dim exUseObj As Exception
 
         Try
             ' "[Main]" becomes "MAIN]" here, then "MAIN" below; "[]" yields "".
@@ -127,8 +124,7 @@ Public Class RWINI
                 strSectName = ""
             End If
         Catch exi As Exception
-            exUseObj = exi
-            If (m_ExObj Is Nothing) Then m_ExObj = exUseObj
+            If (m_ExObj Is Nothing) Then m_ExObj = exi
             strSectName = ""
         End Try
 
@@ -138,7 +134,6 @@ Public Class RWINI
     Private Sub CheckAndAddTB(ByVal strKey As String, _
     ByVal strValue As String, _
     ByRef tbObj As Hashtable)
-        Dim exUseObj As Exception
         Try
             If (tbObj.Count > 0) Then
                 ' On a duplicate section or key, the first occurrence is kept and later ones are
@@ -150,9 +145,8 @@ Public Class RWINI
                 Call tbObj.Add(strKey, strValue)
             End If
         Catch exi As Exception
-            exUseObj = exi
             m_intErrCode = -2
-            If (m_ExObj Is Nothing) Then m_ExObj = exUseObj
+            If (m_ExObj Is Nothing) Then m_ExObj = exi
         End Try
     End Sub
 
@@ -162,7 +156,6 @@ Public Class RWINI
         Dim strKeyName As String = ""
         Dim strValue As String = ""
         Dim strTBKey As String = ""
-        Dim exUseObj As Exception
 
         Try
             intEqualPos = InStr(strLine, cstrEqualSymbol)
@@ -178,14 +171,12 @@ Public Class RWINI
                 Call CheckAndAddTB(strTBKey, strValue, m_htbSectKey)
             End If
         Catch exi As Exception
-            exUseObj = exi
             m_intErrCode = -3
-            If (m_ExObj Is Nothing) Then m_ExObj = exUseObj
+            If (m_ExObj Is Nothing) Then m_ExObj = exi
         End Try
     End Sub
 
     Private Sub SetupHasTableContent(ByVal strLine As String, ByRef strSect As String)
-        Dim exUseObj As Exception
 
         Try
             strLine = strLine.Trim()
@@ -201,9 +192,8 @@ Public Class RWINI
                 Call CheckAndAddSectKeyTB(strSect, strLine)
             End If
         Catch exi As Exception
-            exUseObj = exi
             m_intErrCode = -4
-            If (m_ExObj Is Nothing) Then m_ExObj = exUseObj
+            If (m_ExObj Is Nothing) Then m_ExObj = exi
         End Try
     End Sub
 
@@ -211,7 +201,6 @@ Public Class RWINI
     ByVal strKeyName As String) As String
         Dim strTBKeyValue As String = ""
         Dim strFindKey As String = ""
-        Dim exUseObj As Exception
 
         Try
             strTBKeyValue = ""
@@ -224,10 +213,9 @@ Public Class RWINI
 
             strTBKeyValue = GetHashTBKeyValue(strFindKey, m_htbSectKey)
         Catch exi As Exception
-            exUseObj = exi
             strTBKeyValue = ""
             m_intErrCode = -99
-            If (m_ExObj Is Nothing) Then m_ExObj = exUseObj
+            If (m_ExObj Is Nothing) Then m_ExObj = exi
         End Try
 
         Return (strTBKeyValue)
@@ -235,7 +223,6 @@ Public Class RWINI
 
     Private Function GetHashTBKeyValue(ByVal strFindKey As String, ByVal htbObj As Hashtable) As String
         Dim strTBKeyValue As String = ""
-        Dim exUseObj As Exception
 
         Try
             ' A missing key and an empty value both return "".
@@ -243,10 +230,9 @@ Public Class RWINI
                 strTBKeyValue = CStr(htbObj.Item(strFindKey))
             End If
         Catch exi As Exception
-            exUseObj = exi
             m_intErrCode = -5
             strTBKeyValue = ""
-            If (m_ExObj Is Nothing) Then m_ExObj = exUseObj
+            If (m_ExObj Is Nothing) Then m_ExObj = exi
         End Try
 
 
