@@ -25,7 +25,7 @@ Public Class RWINI
 
     Public Sub New()
         MyBase.New()
-        Call InitialProperyValue()
+        Call InitialPropertyValue()
     End Sub
 
     Public Sub New(ByVal strINIFile As String)
@@ -75,7 +75,7 @@ Public Class RWINI
         End Try
     End Sub
 
-    Private Sub InitialProperyValue()
+    Private Sub InitialPropertyValue()
         m_htbSectKey = Nothing
         m_htbSection = Nothing
         m_strINIFile = ""
@@ -98,7 +98,7 @@ Public Class RWINI
                 strOneLine = sr.ReadLine()
 
                 While Not (strOneLine Is Nothing)
-                    Call SetupHasTableContent(strOneLine, strSectName)
+                    Call SetupHashTableContent(strOneLine, strSectName)
                     strOneLine = sr.ReadLine()
                 End While
             End If
@@ -176,7 +176,7 @@ Public Class RWINI
         End Try
     End Sub
 
-    Private Sub SetupHasTableContent(ByVal strLine As String, ByRef strSect As String)
+    Private Sub SetupHashTableContent(ByVal strLine As String, ByRef strSect As String)
 
         Try
             strLine = strLine.Trim()
