@@ -15,7 +15,7 @@ Public Class CListNode
 
 #Region "Class Properties"
 
-   Private Sub InitalProperyValue()
+   Private Sub InitialPropertyValue()
       mData = Nothing
       mKey = Nothing
       mAttribute = Nothing
@@ -37,7 +37,7 @@ Public Class CListNode
    End Sub
 
    Public Sub New()
-      InitalProperyValue()
+      InitialPropertyValue()
    End Sub
 
    Public Sub New(ByVal iData As System.IComparable)
