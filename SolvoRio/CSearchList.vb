@@ -485,27 +485,27 @@ Public Class CSearchList
                         blnFound = True
                      End If
                   Case CListEnum.SearchResultOption.Greater
-                     i = CInt(ItemValue.CompareTo(RefNode.SearchValue))
+                     i = ItemValue.CompareTo(RefNode.SearchValue)
                      If i > 0 Then
                         blnFound = True
                      End If
                   Case CListEnum.SearchResultOption.GreaterAndEqual
-                     i = CInt(ItemValue.CompareTo(RefNode.SearchValue))
+                     i = ItemValue.CompareTo(RefNode.SearchValue)
                      If i >= 0 Then
                         blnFound = True
                      End If
                   Case CListEnum.SearchResultOption.Less
-                     i = CInt(ItemValue.CompareTo(RefNode.SearchValue))
+                     i = ItemValue.CompareTo(RefNode.SearchValue)
                      If i < 0 Then
                         blnFound = True
                      End If
                   Case CListEnum.SearchResultOption.LessAndEqual
-                     i = CInt(ItemValue.CompareTo(RefNode.SearchValue))
+                     i = ItemValue.CompareTo(RefNode.SearchValue)
                      If i <= 0 Then
                         blnFound = True
                      End If
                   Case CListEnum.SearchResultOption.NotEqual
-                     i = CInt(ItemValue.CompareTo(RefNode.SearchValue))
+                     i = ItemValue.CompareTo(RefNode.SearchValue)
                      If i <> 0 Then
                         blnFound = True
                      End If
