@@ -93,7 +93,7 @@ Public Class LoadControlText : Implements IDisposable
                     Throw m_ExObj
                 End If
                 'Loading all controls' text in the form
-                PeformLoadResourceControlText(strFrmName)
+                PerformLoadResourceControlText(strFrmName)
                 If m_ExObj IsNot Nothing Then
                     Throw m_ExObj
                 End If
@@ -201,7 +201,7 @@ Public Class LoadControlText : Implements IDisposable
     'Processing all control inside of the form object
     'Get all to name of the control and using control name giving it text which
     'get from resource file and setting what tooltip string for a control.
-    Private Sub PeformLoadResourceControlText(ByVal strSect As String)
+    Private Sub PerformLoadResourceControlText(ByVal strSect As String)
         ' Same rules as PerformPanelControlResources, applied to the form's top-level
         ' controls.
         Dim ctlObj As Control
@@ -348,11 +348,11 @@ Public Class LoadControlText : Implements IDisposable
                 Select Case strType
                     Case "TABCONTROL"
                         'For tab page retrieve it's tool tip from resource file
-                        Call GetTabContolToolTip(ctl)
+                        Call GetTabControlToolTip(ctl)
                     Case "STATUSBAR" 'Status bar control object
                         'For status bar object, retrieve it's panel's tool tip
                         'from resource file and setting to the control
-                        Call GetStatusBarContolToolTip(ctl)
+                        Call GetStatusBarControlToolTip(ctl)
                 End Select
             End If
         Catch ex As Exception
@@ -362,7 +362,7 @@ Public Class LoadControlText : Implements IDisposable
         End Try
     End Sub
     'For tab control retreive it's tool tip string from resouce file
-    Private Sub GetTabContolToolTip(ByVal ctl As Control)
+    Private Sub GetTabControlToolTip(ByVal ctl As Control)
         Dim strKey, strFrmName, strTxt As String    'Working local varible
         Dim tbctlObj As TabControl  'Tab control object
         Dim tbObj As TabPage        'Tab page object
@@ -393,7 +393,7 @@ Public Class LoadControlText : Implements IDisposable
     End Sub
     'For Status bar control, retrieve string resource from resource file 
     'and setting what status bar object
-    Private Sub GetStatusBarContolToolTip(ByVal ctl As Control)
+    Private Sub GetStatusBarControlToolTip(ByVal ctl As Control)
         Dim strKey, strFrmName, strTxt As String    'Working local varible
         Dim sbctlObj As StatusBar                   'Status bar control object
         Dim sbpObj As StatusBarPanel                'Status bar panel object
