@@ -20,7 +20,7 @@ Public Class LoadResourceText
             'If there was wrong, so clear strTxt and display the error message.
             strTxt = ""
             ' Any failure shows a modal message box and returns an empty string to the caller.
-            MessageBox.Show("Critical Error: " & ex.Message.ToString, "Critical Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show("Critical Error: " & ex.Message, "Critical Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         Finally
             'Disposing rwini object
             If rwObj IsNot Nothing Then

@@ -122,7 +122,7 @@ Public Class frmAbout
             End With
             objLoadResText = Nothing
         Catch eData As Exception
-            MessageBox.Show(eData.Message.ToString, LoadResText(gstrLangCapFile, "MESSAGE", "CriticalErr"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(eData.Message, LoadResText(gstrLangCapFile, "MESSAGE", "CriticalErr"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
         End Try
     End Sub
@@ -166,7 +166,7 @@ Public Class frmAbout
                 End Select
             End With
         Catch eData As Exception
-            MessageBox.Show(eData.Message.ToString, LoadResText(gstrLangCapFile, "MESSAGE", "CriticalErr"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(eData.Message, LoadResText(gstrLangCapFile, "MESSAGE", "CriticalErr"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
         End Try
     End Sub
@@ -193,7 +193,7 @@ Public Class frmAbout
                 MessageBox.Show(LoadResText(gstrLangCapFile, "MESSAGE", "ReRunApp"), LoadResText(gstrLangCapFile, "MESSAGE", "InfoCap"), MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
         Catch eData As Exception
-            MessageBox.Show(eData.Message.ToString, LoadResText(gstrLangCapFile, "MESSAGE", "CriticalErr"), MessageBoxButtons.OK, MessageBoxIcon.Error)
+            MessageBox.Show(eData.Message, LoadResText(gstrLangCapFile, "MESSAGE", "CriticalErr"), MessageBoxButtons.OK, MessageBoxIcon.Error)
             Return
         End Try
     End Sub
