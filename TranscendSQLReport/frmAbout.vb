@@ -30,9 +30,9 @@ Public Class frmAbout
             GetControlsResourceText()
 
             With Me
-                .lblProduct.Text = "TranscendSQL Report"
-                .lblVersion.Text = "1.00"
-                .lblbuildVersion.Text = "1202"
+                .lblProduct.Text = gcstrProductName
+                .lblVersion.Text = gcstrVersion
+                .lblbuildVersion.Text = gcstrBuildVersion
 
                 ' Must run before CheckRegisterValid, which reads the name and serial globals this
                 ' fills.
