@@ -3,7 +3,7 @@ Imports GenCompAuthorizeKey
 Imports StringEncodeEncrypt
 
 ' The application keys and character sets here are made up for the tests; no product name or
-' key constant is used, and no made-up key is ever given to the classes of 008.
+' key constant is used, and no made-up key is ever given to the StringEncodeEncrypt classes.
 Public Class AccessKeyTests
     Private Const AppKey As String = "UnitTestApp"
     Private Const Chars As String = "QRSTUVWXYZ23456789"

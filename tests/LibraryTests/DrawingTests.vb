@@ -23,7 +23,6 @@ Public Class DrawingTests
     End Sub
 
     ' Alpha from the first colour, red, green and blue from the others; an unknown name is black.
-    ' Fails until 011's mend: the channels are passed as whole ARGB values, so FromArgb throws.
     <Fact>
     Public Sub FourNameAlphaBlendTakesOneChannelFromEachColour()
         Assert.Equal(Color.FromArgb(0, 0, 255, 255), TColorUtil.SetColorAlphaBendFromName("Transparent", "no-such-colour", "Lime", "Blue"))

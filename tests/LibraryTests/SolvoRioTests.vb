@@ -115,8 +115,7 @@ Public Class SolvoRioTests
     End Sub
 
     ' A start node that is not the head and matches itself: the real predecessor is relinked, and
-    ' removing the tail leaves a tail behind. Fails until 009's mend: the disposed node stays linked
-    ' and the tail is lost, so the next InsertAtBack wipes the list.
+    ' removing the tail leaves a tail behind.
     <Fact>
     Public Sub RemoveSearchNodeFromMatchingStartNodeRelinksPredecessor()
         Dim lst As New CList, ok As Boolean
