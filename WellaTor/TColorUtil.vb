@@ -10,13 +10,13 @@ Public Class TColorUtil
     Public Shared Function ColorNameExist(ByVal strColorName As String) As Boolean
 
         ' Stays False unless a match is found, so any early exit or exception reports "not found".
-        Dim blnSucess As Boolean
+        Dim blnSuccess As Boolean
         Dim objColorProperty As System.Type
         Dim objColor As System.Drawing.Color
         Dim objConverter As System.ComponentModel.TypeConverter
         Dim objStandardValues As System.Collections.IEnumerable
 
-        blnSucess = False
+        blnSuccess = False
         Try
             ' A null name throws here and is caught below, so null also returns False.
             If strColorName.Trim = "" Then
@@ -34,17 +34,17 @@ Public Class TColorUtil
                     ' If the color has the specified name, 
                     ' return True.
                     If System.ComponentModel.TypeDescriptor.GetConverter(objColor).ConvertToString(objColor).ToLower.Trim = strColorName.ToLower.Trim Then
-                        blnSucess = True
+                        blnSuccess = True
                         GoTo ErrorHandler
                     End If
                 Next
             End If
 ErrorHandler:
         Catch ExceptionError As Exception
-            blnSucess = False
+            blnSuccess = False
         End Try
 
-        Return blnSucess
+        Return blnSuccess
 
     End Function
 
