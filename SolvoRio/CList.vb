@@ -221,7 +221,7 @@ Public Class CList
         ' With criteria A then B, the result is the first child matching B under the first
         ' top-level node matching A. Each further criterion applies one child level deeper.
         Dim RefNode As CListNode = StartNode : Dim SearchNode As CSearchNode = SearchStartNode
-        Dim blnResult As Boolean = False : Dim blnNextNode As Boolean = False
+        Dim blnResult As Boolean = False
         Dim ResultNode As CListNode = Nothing
 
         mExcept = Nothing
@@ -771,14 +771,13 @@ Public Class CList
         '// Reset result to safe default value
         mExcept = Nothing
 
-        Dim resultNode As CListNode = Nothing : Dim refStartUpNode As CListNode : Dim refSearchStartUpNode As CSearchNode
+        Dim resultNode As CListNode = Nothing
         Try
             ' An empty list returns Nothing without touching SearchList. A SearchList of Nothing
             ' on a non-empty list ends in the Catch with the exception kept in mExcept.
             If Not IsNull() Then
                 SyncLock Me
-                    refStartUpNode = mHeadNode : refSearchStartUpNode = SearchList.HeaderNode
-                    resultNode = SearchingWebNode(refStartUpNode, refSearchStartUpNode)
+                    resultNode = SearchingWebNode(mHeadNode, SearchList.HeaderNode)
                 End SyncLock
             End If
         Catch ex As Exception
