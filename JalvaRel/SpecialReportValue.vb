@@ -1,4 +1,3 @@
-Imports JalvaRel.TRPTXML
 Imports System.Data
 Imports System.Data.OracleClient
 Imports SolvoRio
