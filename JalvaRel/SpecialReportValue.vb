@@ -262,12 +262,12 @@ Public Class SpecialReportValue
             ByVal strField As String) As Boolean
 
         '---Declaration
-        Dim blnNotfound As Boolean = False
+        Dim blnFound As Boolean = False
 
         Try
             For Each dc As DataColumn In dtObj.Columns
                 If dc.ColumnName.ToLower = strField.ToLower.Trim Then
-                    blnNotfound = True
+                    blnFound = True
                     Exit For
                 End If
             Next
@@ -279,7 +279,7 @@ Public Class SpecialReportValue
 
         End Try
 
-        Return blnNotfound
+        Return blnFound
 
 
     End Function
