@@ -1020,7 +1020,7 @@ Public Class SpecialReportValue
             As System.Drawing.Image
 
         '---Declaration
-        Dim intRtn As System.Drawing.Image = Nothing
+        Dim imgRtn As System.Drawing.Image = Nothing
         Dim BeginSectPos As Integer = -1
         Dim EndSectPos As Integer = -1
         Dim nLengthOfBeginSymbol As Integer = cstrRptVarBeginSymbol.Length
@@ -1075,7 +1075,7 @@ Public Class SpecialReportValue
                     strVariable = PareseSQLContent.PareseSQLText.ParseSQL(strVariable)
                 End If
 
-                intRtn = GetSQLImageValue(strVariable, strPattern)
+                imgRtn = GetSQLImageValue(strVariable, strPattern)
             End If
 
         Catch objException As Exception
@@ -1083,7 +1083,7 @@ Public Class SpecialReportValue
         End Try
 
 
-        Return intRtn
+        Return imgRtn
 
     End Function
 
