@@ -1024,7 +1024,7 @@ Public Class SpecialReportValue
         Dim BeginSectPos As Integer = -1
         Dim EndSectPos As Integer = -1
         Dim nLengthOfBeginSymbol As Integer = cstrRptVarBeginSymbol.Length
-        Dim nLengthOfEndSymbol As Integer = 0
+        Dim nLengthOfLastRtn As Integer = 0
         Dim objFillPattern As StringFormatPattern.StringFillPattern _
                 = Nothing
 
@@ -1055,11 +1055,11 @@ Public Class SpecialReportValue
 
 
                 'EndSectionPos - 1 - (EndSectionPos + 1)
-                nLengthOfEndSymbol = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
-                If nLengthOfEndSymbol > 0 Then
+                nLengthOfLastRtn = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
+                If nLengthOfLastRtn > 0 Then
                     strLastRtn = strIn.Substring( _
                                                 EndSectPos + nLengthOfBeginSymbol, _
-                                                nLengthOfEndSymbol)
+                                                nLengthOfLastRtn)
                 End If
 
                 'Prepare the variable name
@@ -1100,7 +1100,7 @@ Public Class SpecialReportValue
         Dim BeginSectPos As Integer = -1
         Dim EndSectPos As Integer = -1
         Dim nLengthOfBeginSymbol As Integer = cstrRptVarBeginSymbol.Length
-        Dim nLengthOfEndSymbol As Integer = 0
+        Dim nLengthOfLastRtn As Integer = 0
         Dim objFillPattern As StringFormatPattern.StringFillPattern _
                 = Nothing
         Dim strValue As String = ""
@@ -1128,11 +1128,11 @@ Public Class SpecialReportValue
 
 
                 'EndSectionPos - 1 - (EndSectionPos + 1)
-                nLengthOfEndSymbol = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
-                If nLengthOfEndSymbol > 0 Then
+                nLengthOfLastRtn = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
+                If nLengthOfLastRtn > 0 Then
                     strLastRtn = strIn.Substring( _
                                                 EndSectPos + nLengthOfBeginSymbol, _
-                                                nLengthOfEndSymbol)
+                                                nLengthOfLastRtn)
                 End If
 
                 'Prepare the variable name
@@ -1168,7 +1168,7 @@ Public Class SpecialReportValue
         Dim BeginSectPos As Integer = -1
         Dim EndSectPos As Integer = -1
         Dim nLengthOfBeginSymbol As Integer = cstrRptConstBeginSymbol.Length
-        Dim nLengthOfEndSymbol As Integer = 0
+        Dim nLengthOfLastRtn As Integer = 0
         Dim objFillPattern As StringFormatPattern.StringFillPattern = Nothing
         Dim strVariable As String = ""
         Dim strPattern As String = ""
@@ -1196,11 +1196,11 @@ Public Class SpecialReportValue
 
 
                 'EndSectionPos - 1 - (EndSectionPos + 1)
-                nLengthOfEndSymbol = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
-                If nLengthOfEndSymbol > 0 Then
+                nLengthOfLastRtn = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
+                If nLengthOfLastRtn > 0 Then
                     strLastRtn = strIn.Substring( _
                                                 EndSectPos + nLengthOfBeginSymbol, _
-                                                nLengthOfEndSymbol)
+                                                nLengthOfLastRtn)
                 End If
 
                 'Prepare the variable name
