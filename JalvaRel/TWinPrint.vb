@@ -949,7 +949,7 @@ Public Class TWinPrint
         ' reloaded here, because printing from the preview dialog prints the same document
         ' again and raises this event a second time. The printer is selected first, because
         ' the paper sizes and resolutions read after it come from the selected printer.
-        Dim strOnePrinter As String = "", strOneSQL As String = "", strOneSQLDBType As String = ""
+        Dim strOneConnect As String = "", strOneSQL As String = "", strOneSQLDBType As String = ""
         Dim rtSqlPS As ReportSQL = Nothing, blnLndScp As Boolean = False
         ' This is the document's own settings object, so the changes below apply to it
         ' directly.
@@ -1009,13 +1009,13 @@ Public Class TWinPrint
             Me.m_pd.DefaultPageSettings = pgSetting
 
             '-- To Get Main SQL statement
-            Call Me.GetSQLInfo("mainsql", strOnePrinter, strOneSQL, strOneSQLDBType)
-            ' strOnePrinter holds the main query's connection string here, as returned by
+            Call Me.GetSQLInfo("mainsql", strOneConnect, strOneSQL, strOneSQLDBType)
+            ' strOneConnect holds the main query's connection string here, as returned by
             ' GetSQLInfo. The main query's table is added to m_MainDataSet first, so it is
             ' Tables(0) for PrintReportDetail.
             rtSqlPS = New ReportSQL(Me.m_CurrRptKey, Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
             With rtSqlPS
-                .GetSQLDataSet("mainsql", strOneSQLDBType, strOnePrinter, strOneSQL, Me.m_MainDataSet)
+                .GetSQLDataSet("mainsql", strOneSQLDBType, strOneConnect, strOneSQL, Me.m_MainDataSet)
                 If .ErrorException IsNot Nothing Then
                     ' Recorded before the throw so the catch below does not log it a second
                     ' time.
