@@ -1225,8 +1225,8 @@ Public Class TWinPrint
         Dim strFontSize As String, strFontName As String, strKey As String, strValue As String
         Dim strPrintTotal As String, strPrtSubTotal As String
         Dim strLnyBfr As String, strLnyAfr As String, strIsShowOnBreak As String
-        Dim strLeftMargin As Single = ev.MarginBounds.Left
-        Dim strRightMargin As Single = ev.MarginBounds.Right
+        Dim sngLeftMargin As Single = ev.MarginBounds.Left
+        Dim sngRightMargin As Single = ev.MarginBounds.Right
         Dim strFormulaExp As String
 
         Try
@@ -1289,8 +1289,8 @@ Public Class TWinPrint
                                 ' Row justification spans the full margin width and overrides
                                 ' col1 and cellwidth. Margins from 100 to 750 give col1 100
                                 ' and width 650.
-                                cstVal.CellColumn1 = strLeftMargin
-                                cstVal.CellWidth = strRightMargin - strLeftMargin
+                                cstVal.CellColumn1 = sngLeftMargin
+                                cstVal.CellWidth = sngRightMargin - sngLeftMargin
                             End If
 
                         Case "content_format"
@@ -3353,24 +3353,24 @@ Public Class TWinPrint
                             If .CellLineWidth > 0.0 Then
                                 sngLineWidth = .CellLineWidth
                             End If
-                            Dim strRow1 As Single, strRow2 As Single
+                            Dim sngRow1 As Single, sngRow2 As Single
                             ' A row that is not given defaults to the current position, which
                             ' gives a horizontal line there.
                             If .CellRow1 >= 0 Then
-                                strRow1 = .CellRow1
+                                sngRow1 = .CellRow1
                             Else
-                                strRow1 = yPos
+                                sngRow1 = yPos
                             End If
                             If .CellRow2 >= 0 Then
-                                strRow2 = .CellRow2
+                                sngRow2 = .CellRow2
                             Else
-                                strRow2 = yPos
+                                sngRow2 = yPos
                             End If
 
                             Call Me.PrintContentLine(ev.Graphics, rtnCellLineColor, .CellColumn1, _
-                                                        strRow1, _
+                                                        sngRow1, _
                                                         .CellColumn2, _
-                                                        strRow2, _
+                                                        sngRow2, _
                                                         sngLineWidth)
                             '-- Reset the next printed position in this case
                             'here you need to have a line width count as well
@@ -3378,7 +3378,7 @@ Public Class TWinPrint
                                 ' A line without a fixed row advances the position by its
                                 ' height plus its width. A horizontal line at 300 with width 1
                                 ' moves the next line to 301.
-                                sngCurrentYpos = yPos + ((strRow2 - strRow1) + sngLineWidth)
+                                sngCurrentYpos = yPos + ((sngRow2 - sngRow1) + sngLineWidth)
                                 If strPrintingTotal <> "1" Then
                                     If sngLastPrintedPos.CompareTo(sngCurrentYpos) < 0 Then
                                         sngLastPrintedPos = sngCurrentYpos
