@@ -1573,7 +1573,7 @@ Public Class TWinPrint
         Try
             pen = New Pen(fgColor, sngLineWidth)
             If Not bgColor.IsEmpty Then
-                Call FillEllispeF(e, rectF, bgColor)
+                Call FillEllipseF(e, rectF, bgColor)
             End If
 
             If sngLineWidth > 0.0 Then
@@ -1594,7 +1594,7 @@ Public Class TWinPrint
 
     '-- Fuc: Fill the ellipse base on the given parameter
     '--
-    Private Sub FillEllispeF(ByVal e As Graphics, ByVal rectF As System.Drawing.RectangleF, ByVal rectColor As Color)
+    Private Sub FillEllipseF(ByVal e As Graphics, ByVal rectF As System.Drawing.RectangleF, ByVal rectColor As Color)
         Dim br As SolidBrush = New SolidBrush(rectColor)
 
         Try
