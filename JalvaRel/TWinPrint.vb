@@ -206,7 +206,7 @@ Public Class TWinPrint
         Dim clnNode As CListNode = Nothing
         Try
             '--
-            Me.m_RptBreak = CType(0, Single)
+            Me.m_RptBreak = 0
             '--
             With clsSearch
                 csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
@@ -1315,7 +1315,7 @@ Public Class TWinPrint
                                 cstVal.CellLineWidth = CType(strValue, System.Single)
                             End If
                         Case "show_onbreak"
-                            strIsShowOnBreak = CType(strValue, String).ToLower
+                            strIsShowOnBreak = strValue.ToLower
                             Select Case strIsShowOnBreak
                                 ' show_onbreak, line_before and line_after accept yes, y, t or
                                 ' true. An empty value means no.
@@ -1325,7 +1325,7 @@ Public Class TWinPrint
                                     cstVal.CellShowOnBreak = "no"
                             End Select
                         Case "line_before"
-                            strLnyBfr = CType(strValue, String).ToLower
+                            strLnyBfr = strValue.ToLower
                             Select Case strLnyBfr
                                 Case "yes", "y", "t", "true"
                                     cstVal.LineBefore = "yes"
@@ -1333,7 +1333,7 @@ Public Class TWinPrint
                                     cstVal.LineBefore = "no"
                             End Select
                         Case "line_after"
-                            strLnyAfr = CType(strValue, String).ToLower
+                            strLnyAfr = strValue.ToLower
                             Select Case strLnyAfr
                                 Case "yes", "y", "t", "true"
                                     cstVal.LineAfter = "yes"
@@ -1341,7 +1341,7 @@ Public Class TWinPrint
                                     cstVal.LineAfter = "no"
                             End Select
                         Case "print_subtotal"
-                            strPrtSubTotal = CType(strValue, String).ToLower
+                            strPrtSubTotal = strValue.ToLower
                             Select Case strPrtSubTotal
                                 ' For print_subtotal, print_total and formula, an empty value
                                 ' means yes.
@@ -1351,7 +1351,7 @@ Public Class TWinPrint
                                     cstVal.PrintSubTotal = "no"
                             End Select
                         Case "print_total"
-                            strPrintTotal = CType(strValue, String).ToLower
+                            strPrintTotal = strValue.ToLower
                             Select Case strPrintTotal
                                 Case "yes", "y", "t", "true", ""
                                     cstVal.PrintTotal = "yes"
@@ -1361,7 +1361,7 @@ Public Class TWinPrint
                         Case "total_field_type"
                             cstVal.TotalFieldType = strValue
                         Case "formula"
-                            strFormulaExp = CType(strValue, String).ToLower
+                            strFormulaExp = strValue.ToLower
                             Select Case strFormulaExp
                                 Case "yes", "y", "t", "true", ""
                                     cstVal.FormulaExpression = "yes"
@@ -1874,7 +1874,7 @@ Public Class TWinPrint
                             Throw speRptValue.ErrorException
                         End If
                     Case Else
-                        rtString = .CellContent.ToString
+                        rtString = .CellContent
                 End Select
 
             End With
@@ -3233,7 +3233,7 @@ Public Class TWinPrint
         Dim dlMarginRight As Single = ev.MarginBounds.Right
         Dim PFont As Font = Me.m_DefaultFont
         Dim rtnRect As New System.Drawing.RectangleF()
-        Dim sngLineWidth As Single = CType(1, Single), rtnCellColor As Color = System.Drawing.Color.Empty
+        Dim sngLineWidth As Single = 1, rtnCellColor As Color = System.Drawing.Color.Empty
         Dim rtnCellLineColor As Color = System.Drawing.Color.Empty, rtnFGC As Color = System.Drawing.Color.Empty
         Dim blnPrint As Boolean = True, sngCurrentYpos As Single
 
@@ -3805,7 +3805,7 @@ Public Class TWinPrint
                 ' Tables(0) is the main query, loaded first in BeginPrint. With an empty table
                 ' Count - 1 is -1, so the loop ends after its first pass. After the last row the
                 ' totals follow on this page, even when it is full.
-                If Me.m_CurrentMainSQLRow >= CType(Me.m_MainDataSet.Tables(0).Rows.Count - 1, Integer) Then
+                If Me.m_CurrentMainSQLRow >= Me.m_MainDataSet.Tables(0).Rows.Count - 1 Then
                     blnBK = False
                     Exit Sub
                 Else
