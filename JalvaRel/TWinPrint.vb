@@ -1451,8 +1451,7 @@ Public Class TWinPrint
                     rtnHeight = pf.GetHeight(ev.Graphics)
                 End If
 
-                Dim ptRectangle As New System.Drawing.RectangleF(rtnLeftCol, rtnTopRow, rtnWidth, rtnHeight)
-                PRect = ptRectangle
+                PRect = New System.Drawing.RectangleF(rtnLeftCol, rtnTopRow, rtnWidth, rtnHeight)
 
             End With
 
@@ -1937,8 +1936,7 @@ Public Class TWinPrint
                     ' Only non-blank values are evaluated, and only after blanking, so a
                     ' suppressed value is never evaluated.
                     fm = New FormulaEvaluate.FormulaEvaluate(strVal, Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
-                    Dim rsFormula As Double = fm.Evaluate(Nothing)
-                    strVal = rsFormula.ToString
+                    strVal = fm.Evaluate(Nothing).ToString
                 End If
 
                 '-- Apply output pattern
@@ -1976,8 +1974,7 @@ Public Class TWinPrint
         ' Fills strIn into strPattern from the left, following the rules of StringFillPattern.
         Dim strPt As New StringFormatPattern.StringFillPattern(strIn, strPattern, _
                             StringFormatPattern.StringFillPatternEnum.FillStringDirection.FromLeft)
-        Dim strRtn As String = strPt.PatternResult
-        Return strRtn
+        Return strPt.PatternResult
     End Function
 
     '-- Func: Print the text bases on the given point
@@ -2021,8 +2018,7 @@ Public Class TWinPrint
                 '-- Evaluate the formula if need to be
                 If .FormulaExpression = "yes" AndAlso strVal.Trim <> "" Then
                     fm = New FormulaEvaluate.FormulaEvaluate(strVal, Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
-                    Dim rsFormula As Double = fm.Evaluate(Nothing)
-                    strVal = rsFormula.ToString
+                    strVal = fm.Evaluate(Nothing).ToString
                 End If
 
                 '-- Apply output pattern
