@@ -2365,8 +2365,8 @@ Public Class TWinPrint
         ' if it also prints its subtotal or total.
         Dim strCellID As String = "", cstCell As TRPTCellStruct = Nothing
         Dim cnCell As CListNode = Nothing
-        Dim blnPrintLineFlag As Boolean = False, blnOnlyOneBreak As Boolean = False, strFir As String = ""
-        Dim strSec As String = "", blnNeedPrintBreakLine As Boolean = True
+        Dim blnPrintLineFlag As Boolean = False, blnOnlyOneBreak As Boolean = False, strFieldName As String = ""
+        Dim strValue As String = "", blnNeedPrintBreakLine As Boolean = True
 
         Try
             If Not cnLoop Is Nothing Then
@@ -2374,7 +2374,7 @@ Public Class TWinPrint
             End If
             Do While Not cnCell Is Nothing
                 blnPrintLineFlag = False    'reset flag
-                strFir = ""
+                strFieldName = ""
                 '-- here node key value is the cell(.*)
                 strCellID = CType(cnCell.KeyValue, String).Trim
                 cstCell = New TRPTCellStruct(Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
@@ -2440,14 +2440,14 @@ Public Class TWinPrint
                                 cstCell.CellColumn2 = cstCell.CellColumn1 + cstCell.CellWidth
                             End If
                             '-- test whether is the break should be executed
-                            Call Me.GetPrintCellCurrentFieldAndValue(cstCell, strFir, strSec, _
+                            Call Me.GetPrintCellCurrentFieldAndValue(cstCell, strFieldName, strValue, _
                                                                     blnPrintTotal)
                             '-- the break will be printed only when according break field
                             ' is before the given strBreakField
                             If Not blnPrintTotal Then
                                 ' Same rule as for the figures: no line is drawn for cells
                                 ' whose field comes after strBreakField in the break list.
-                                Call Me.CheckBreakFieldSeq(strFir, strBreakField, blnNeedPrintBreakLine)
+                                Call Me.CheckBreakFieldSeq(strFieldName, strBreakField, blnNeedPrintBreakLine)
                             Else
                                 blnNeedPrintBreakLine = True
                             End If
@@ -2631,7 +2631,7 @@ Public Class TWinPrint
         Dim cstCell As TRPTCellStruct = Nothing, cnCell As CListNode = Nothing
         Dim blnPrintFlag As Boolean = False, blnOnlyOne As Boolean
         Dim strCellID As String, strCtrlFldName As String = ""
-        Dim strIsPrinted As String, strFir As String
+        Dim strTotalValue As String, strValue As String
 
         Try
             '--
@@ -2673,7 +2673,7 @@ Public Class TWinPrint
                                 blnOnlyOne = True
                             End If
                             Call Me.GetPrintCellCurrentFieldAndValue(cstCell, strCtrlFldName, _
-                                                                     strFir, blnPrinttotal)
+                                                                     strValue, blnPrinttotal)
                             If Not blnPrinttotal Then
                                 ' A subtotal is skipped for cells whose field comes after
                                 ' strBreakField in the break list (see CheckBreakFieldSeq).
@@ -2687,8 +2687,8 @@ Public Class TWinPrint
                             ' accumulating.
                             If blnNeedPrint Then
                                 '-- then change the break line before and after the total break value
-                                Call Me.FindOutTotalBreakValue(strCellID, strBreakField, strIsPrinted)
-                                cstCell.CellContent = strIsPrinted
+                                Call Me.FindOutTotalBreakValue(strCellID, strBreakField, strTotalValue)
+                                cstCell.CellContent = strTotalValue
                                 ' Forced to Text so PrintCell draws the figure whatever
                                 ' content_type the cell has.
                                 cstCell.CellContentType = TRPTCellEnum.CellType.Text
