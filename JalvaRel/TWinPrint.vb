@@ -3637,24 +3637,24 @@ Public Class TWinPrint
                             ByVal rcNode As TRPTCellListNode) As TRPTCellListNode
         ' Linear search of the previous row's cells by CellID. Returns Nothing when no cell
         ' has that id.
-        Dim rtcStncNode As TRPTCellListNode = Nothing, blnFound As Boolean = False
+        Dim rcPrevNode As TRPTCellListNode = Nothing, blnFound As Boolean = False
         Try
             '-- Search the previous cell immediate node
             If Not PrevCellList Is Nothing Then
-                rtcStncNode = PrevCellList.HeaderNode
-                While (Not rtcStncNode Is Nothing) And (Not blnFound)
-                    With rtcStncNode
+                rcPrevNode = PrevCellList.HeaderNode
+                While (Not rcPrevNode Is Nothing) And (Not blnFound)
+                    With rcPrevNode
                         If .ReportCell.CellID = rcNode.ReportCell.CellID Then
                             blnFound = True
                         Else
-                            rtcStncNode = .NextNode
+                            rcPrevNode = .NextNode
                         End If
                     End With
                 End While
             End If
 
             If Not blnFound Then
-                rtcStncNode = Nothing
+                rcPrevNode = Nothing
             End If
 
         Catch ex As Exception
@@ -3663,7 +3663,7 @@ Public Class TWinPrint
 
             End If
         End Try
-        Return rtcStncNode
+        Return rcPrevNode
     End Function
 
     '-- Func: Print ReportDetail
