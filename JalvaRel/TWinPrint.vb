@@ -3687,10 +3687,10 @@ Public Class TWinPrint
         Dim sngStartBreakLine As Single = sngPrintedPos
         ' Holds the previous row's cells so repeated values can be blanked. It is local, so
         ' the first row on each page has no previous row and prints every label.
-        Dim bkCellList As TRPTCellLinkedList = Nothing, cnCellList As TRPTCellLinkedList = Nothing
+        Dim bkCellList As TRPTCellLinkedList = Nothing, prevCellList As TRPTCellLinkedList = Nothing
         Dim blnSameCellID As Boolean = False, pBKCell As TRPTCellStruct = Nothing
         Dim crcPrev As TRPTCellListNode = Nothing, crc As TRPTCellListNode = Nothing
-        Dim cCellList As CListNode = Nothing
+        Dim cnCell As CListNode = Nothing
 
         Try
             '-- Do while to print line only when it rolls to next page
@@ -3708,24 +3708,24 @@ Public Class TWinPrint
                 '-- find the child node start label
                 Call Me.SearchReportNode("report_detail", cnDetail)
                 If Not cnDetail Is Nothing Then
-                    cCellList = cnDetail.FirstChildNode
+                    cnCell = cnDetail.FirstChildNode
                 End If
 
-                ' One list is reused for every row. Its nodes are handed to cnCellList at the
+                ' One list is reused for every row. Its nodes are handed to prevCellList at the
                 ' end of each pass and its header is cleared.
                 If bkCellList Is Nothing Then
                     bkCellList = New TRPTCellLinkedList
                 End If
 
-                Do While Not cCellList Is Nothing
-                    strCellID = CType(cCellList.KeyValue, String).Trim
+                Do While Not cnCell Is Nothing
+                    strCellID = CType(cnCell.KeyValue, String).Trim
                     cstCell = New TRPTCellStruct(Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
                     If strCellID.IndexOf("cell") >= 0 Then
                         '-- determine whether the cell is visible
                         cstCell.CellID = strCellID
-                        Call Me.GetCellLocation(ev, cCellList, yPos, cstCell, blnIncrementLine)
-                        If Not cCellList.FirstChildNode Is Nothing Then
-                            Call Me.GetCellRelevantInfo(ev, cCellList.FirstChildNode, cstCell)
+                        Call Me.GetCellLocation(ev, cnCell, yPos, cstCell, blnIncrementLine)
+                        If Not cnCell.FirstChildNode Is Nothing Then
+                            Call Me.GetCellRelevantInfo(ev, cnCell.FirstChildNode, cstCell)
                             '-- To Verify if this is a control break point
                             bkCellList.InsertAtBack(cstCell)
                             ' This may print subtotals and break lines for the groups this row
@@ -3745,7 +3745,7 @@ Public Class TWinPrint
                         cstCell = Nothing
                     End If
                     ' -- Move the the Next cnell node 
-                    cCellList = cCellList.NextNode
+                    cnCell = cnCell.NextNode
                 Loop
 
                 '-- Scan through the break list for value
@@ -3758,8 +3758,8 @@ Public Class TWinPrint
                     '-- find out the previous detail cell with the same cellid as
                     '   inlist loop level node
                     pBKCell = Nothing
-                    If Not cnCellList Is Nothing Then
-                        crcPrev = Me.SearchPreviousCellList(cnCellList, crc)
+                    If Not prevCellList Is Nothing Then
+                        crcPrev = Me.SearchPreviousCellList(prevCellList, crc)
                         pBKCell = crcPrev.ReportCell
                     End If
 
@@ -3772,14 +3772,14 @@ Public Class TWinPrint
                     crc = crc.NextNode
                 End While
 
-                '-- Here if cnCellList is nothing then create it
+                '-- Here if prevCellList is nothing then create it
                 '   then assign all of new bkCellList value to it
-                If cnCellList Is Nothing Then
-                    cnCellList = New TRPTCellLinkedList
+                If prevCellList Is Nothing Then
+                    prevCellList = New TRPTCellLinkedList
                 End If
-                ' The nodes now belong to cnCellList. Clearing bkCellList's header makes the
+                ' The nodes now belong to prevCellList. Clearing bkCellList's header makes the
                 ' next row start a new chain instead of appending to this one.
-                cnCellList.HeaderNode = bkCellList.HeaderNode
+                prevCellList.HeaderNode = bkCellList.HeaderNode
                 If bkCellList IsNot Nothing Then
                     bkCellList.HeaderNode = Nothing
                 End If
