@@ -406,7 +406,7 @@ Public Class TRPTXMLReader
 
                                         'add the attribute to hash table
                                         'get attribute name
-                                        xmlAttributes.Add(.Name.ToString.ToLower.Trim, .Value.ToString.Trim)
+                                        xmlAttributes.Add(.Name.ToLower.Trim, .Value.Trim)
 
                                     Loop
 
@@ -547,7 +547,7 @@ Public Class TRPTXMLReader
 
                                     ' Text goes to the most recently inserted node. It is trimmed,
                                     ' and a later text run replaces an earlier one.
-                                    CurNode.DataValue = .Value.ToString.Trim
+                                    CurNode.DataValue = .Value.Trim
 
                                 End If
 
