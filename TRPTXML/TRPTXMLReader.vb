@@ -789,11 +789,7 @@ Public Class TRPTXMLReader
     Private Sub AddSearchListNode(ByVal strSearchKey As String, ByVal SearchItem As SearchByWhichItem, _
                                     ByVal CompareOption As SearchResultOption, ByRef SearchList As CSearchList)
 
-        Dim newSearchNode As CSearchNode
-
-        newSearchNode = Nothing
-
-        newSearchNode = SearchList.InsertAtBack(strSearchKey, SearchItem, CompareOption)
+        SearchList.InsertAtBack(strSearchKey, SearchItem, CompareOption)
 
     End Sub
 
