@@ -299,7 +299,7 @@ Public Class TRPTXMLReader
         Dim ChildXMLList As CList 'used to store the current list to be searched which starts for next searching
         Dim SearchList As CSearchList
         Dim CurNode As CListNode 'used to hold the object of the current inserted node
-        Dim ChildNode As CListNode 'used to hold the object of the child node
+        Dim ParentNode As CListNode 'used to hold the object of the parent node
         Dim LevelNode As CListNode 'used to walk the nodes of one level in searching
         Dim SearchNode As CSearchNode 'used to walk the search list
         Dim xmlAttributes As Hashtable 'to store the attribute
@@ -317,7 +317,7 @@ Public Class TRPTXMLReader
         strElementSearchKey = ""
         SearchList = Nothing
         CurNode = Nothing
-        ChildNode = Nothing
+        ParentNode = Nothing
         ChildXMLList = Nothing
         xmlAttributes = Nothing
 
@@ -365,7 +365,7 @@ Public Class TRPTXMLReader
                                 ' parent's child chain only while one child is inserted, and it is
                                 ' cleared before each new element.
                                 ChildXMLList.HeaderNode = Nothing
-                                ChildNode = Nothing
+                                ParentNode = Nothing
 
                                 If xmlAttributes IsNot Nothing Then
 
@@ -472,28 +472,28 @@ Public Class TRPTXMLReader
                                         LevelNode = m_XMLList.HeaderNode
                                         SearchNode = SearchList.HeaderNode
                                         Do While SearchNode IsNot Nothing
-                                            ChildNode = Nothing
+                                            ParentNode = Nothing
                                             Do While LevelNode IsNot Nothing
-                                                If SearchNode.SearchValue.CompareTo(LevelNode.KeyValue) = 0 Then ChildNode = LevelNode
+                                                If SearchNode.SearchValue.CompareTo(LevelNode.KeyValue) = 0 Then ParentNode = LevelNode
                                                 LevelNode = LevelNode.NextNode
                                             Loop
-                                            If ChildNode Is Nothing Then Exit Do
-                                            LevelNode = ChildNode.FirstChildNode
+                                            If ParentNode Is Nothing Then Exit Do
+                                            LevelNode = ParentNode.FirstChildNode
                                             SearchNode = SearchNode.NextNode
                                         Loop
 
                                         If m_XMLList.ErrorException Is Nothing Then
 
-                                            If ChildNode IsNot Nothing Then
+                                            If ParentNode IsNot Nothing Then
 
                                                 ' AfterCurrentNode at LastNode appends after the parent's last child.
                                                 ' The header is written back to FirstChildNode
                                                 ' because inserting into an empty chain creates that
                                                 ' header.
-                                                If ChildNode.FirstChildNode IsNot Nothing Then
+                                                If ParentNode.FirstChildNode IsNot Nothing Then
 
                                                     'add parent head node
-                                                    ChildXMLList.HeaderNode = ChildNode.FirstChildNode
+                                                    ChildXMLList.HeaderNode = ParentNode.FirstChildNode
 
                                                 End If
 
@@ -506,7 +506,7 @@ Public Class TRPTXMLReader
                                                     If CurNode IsNot Nothing Then
 
                                                         'set child node item
-                                                        ChildNode.FirstChildNode = ChildXMLList.HeaderNode
+                                                        ParentNode.FirstChildNode = ChildXMLList.HeaderNode
 
                                                     Else
 
