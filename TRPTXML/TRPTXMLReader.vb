@@ -304,7 +304,7 @@ Public Class TRPTXMLReader
         Dim SearchNode As CSearchNode 'used to walk the search list
         Dim xmlAttributes As Hashtable 'to store the attribute
         Dim elementCount As Integer 'used to count the number of element level
-        Dim tempelementCount As Integer 'used to copy the last element count
+        Dim prevElementCount As Integer 'used to copy the last element count
         Dim strKey As String
         Dim strNodeKey As String 'element name with its id value
         Dim strElementSearchKey As String
@@ -313,7 +313,7 @@ Public Class TRPTXMLReader
         ReservedXMLChk = New TRPTReservedXMLElement
 
         elementCount = 0
-        tempelementCount = 0
+        prevElementCount = 0
         strElementSearchKey = ""
         SearchList = Nothing
         CurNode = Nothing
@@ -354,7 +354,7 @@ Public Class TRPTXMLReader
 
                             ' With WhitespaceHandling.All, whitespace-only runs arrive as
                             ' Whitespace or SignificantWhitespace nodes. This Select ignores them,
-                            ' so they never overwrite DataValue. tempelementCount is still updated
+                            ' so they never overwrite DataValue. prevElementCount is still updated
                             ' after them.
                             Case XmlNodeType.Element
                                 'if element is begin
@@ -432,7 +432,7 @@ Public Class TRPTXMLReader
                                     If strElementSearchKey <> "" Then
 
                                         'if the element count is increased
-                                        If elementCount > tempelementCount Then
+                                        If elementCount > prevElementCount Then
 
                                             'add new search node
                                             AddSearchListNode(strElementSearchKey, SearchByWhichItem.KeySearch, _
@@ -560,7 +560,7 @@ Public Class TRPTXMLReader
                                 ' When the depth falls below the previous node's depth, the last
                                 ' pushed key is popped and becomes the search key again. This
                                 ' keeps the path in step with the parent of the next sibling.
-                                If elementCount < tempelementCount Then
+                                If elementCount < prevElementCount Then
 
                                     If Not SearchList.IsNull Then
 
@@ -588,7 +588,7 @@ Public Class TRPTXMLReader
                     End With
 
                     'copy last element count
-                    tempelementCount = elementCount
+                    prevElementCount = elementCount
 
                 Loop
 
