@@ -11,7 +11,7 @@ Public Class TRPTCellListNode
 	#End Region
 
 	#Region "Initialize Private Member Variables"
-		Private Sub InitalProperyValue() 
+		Private Sub InitialPropertyValue() 
 			mRptCell = Nothing 
 			mNextNode = Nothing 
 		End Sub 
@@ -21,7 +21,7 @@ Public Class TRPTCellListNode
 	#Region "Step1 : Initialize Private Member Variables"
 		Public Sub New() 
 			MyBase.New() 
-			InitalProperyValue() 
+			InitialPropertyValue() 
 		End Sub 
 	#End Region
 
