@@ -569,7 +569,7 @@ Public Class TRPTCellLinkedList
     'This function is for insert node at front.
 
     Public Function InsertAtFront(Optional ByVal ReportCell As TRPTCellStruct = Nothing) As TRPTCellListNode
-        Dim NewNode, RefNode As TRPTCellListNode
+        Dim NewNode As TRPTCellListNode
         mExcept = Nothing
         Try
             SyncLock Me
@@ -578,9 +578,7 @@ Public Class TRPTCellLinkedList
                 ' becomes the head. The tail is set only for an empty list, since a front insert
                 ' never changes it.
                 NewNode = New TRPTCellListNode
-                RefNode = NewNode
-                RefNode.ReportCell = ReportCell
-                RefNode = Nothing
+                NewNode.ReportCell = ReportCell
 
                 'Check the head node
                 If IsNull() Then
@@ -618,7 +616,7 @@ Public Class TRPTCellLinkedList
     ''' setter, InsertNode and RemoveSearchNode keep it so.
     ''' </summary>
     Public Function InsertAtBack(Optional ByVal ReportCell As TRPTCellStruct = Nothing) As TRPTCellListNode
-        Dim NewNode, RefNode As TRPTCellListNode
+        Dim NewNode As TRPTCellListNode
         mExcept = Nothing
 
         Try
@@ -627,9 +625,7 @@ Public Class TRPTCellLinkedList
                 'Implement protection here
                 NewNode = New TRPTCellListNode  'Initiate node here
 
-                RefNode = NewNode
-                RefNode.ReportCell = ReportCell
-                RefNode = Nothing
+                NewNode.ReportCell = ReportCell
 
                 'Check the head node
                 If IsNull() Then
