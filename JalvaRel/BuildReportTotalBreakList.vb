@@ -231,7 +231,7 @@ Public Class BuildReportTotalBreakList
 
         End Try
     End Sub
-    Private Sub RetriveDetailCellInfoIntoTotalCell(ByRef cNode As CListNode)
+    Private Sub RetrieveDetailCellInfoIntoTotalCell(ByRef cNode As CListNode)
         '///enhancement 121
         Dim FromList As CList = Nothing
         Dim SearchList As CSearchList
@@ -295,7 +295,7 @@ Public Class BuildReportTotalBreakList
             ' those keys a second time.
             With Me
                 .AddTotalListNode(cNode.FirstChildNode)
-                .RetriveDetailCellInfoIntoTotalCell(cNode)
+                .RetrieveDetailCellInfoIntoTotalCell(cNode)
             End With
         Catch ex As System.Exception
             If m_ExObj Is Nothing Then ClassErrorHandle(ex, "GatherNodeInformation")
@@ -322,7 +322,7 @@ Public Class BuildReportTotalBreakList
         Finally
         End Try
     End Sub
-    Private Sub FindReportControlBeakSection()
+    Private Sub FindReportControlBreakSection()
         '///Purpose: Find out the Report Control Break Section
 
         Dim SearchList As New CSearchList
@@ -542,7 +542,7 @@ Public Class BuildReportTotalBreakList
     Public Sub SetupTotalBreakList()
         '///Purpose: Setup the total break list 
         Try
-            FindReportControlBeakSection()
+            FindReportControlBreakSection()
         Catch ex As System.Exception
             If m_ExObj Is Nothing Then ClassErrorHandle(ex, "SetupTotalBreakList")
         End Try
