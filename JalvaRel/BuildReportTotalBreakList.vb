@@ -92,7 +92,7 @@ Public Class BuildReportTotalBreakList
 
         Dim TotBreakCollection As CList
         Dim objTOtBreakNode As CListNode
-        Dim m_varFromList As CListNode
+        Dim objBreakNode As CListNode
         Dim strKey As String = "" 'DF 210 13 FEB 2005 ADD A VARIABLE
         TotBreakCollection = New CList
         Try
@@ -118,16 +118,16 @@ Public Class BuildReportTotalBreakList
                     ' loop stops at the first insert error.
                     If Not m_TotalBreakList Is Nothing Then
                         '/// Loop through all the total break list and add in the total node
-                        m_varFromList = m_TotalBreakList.HeaderNode
-                        Do Until m_varFromList Is Nothing
-                            strKey = CStr(m_varFromList.KeyValue).Trim
+                        objBreakNode = m_TotalBreakList.HeaderNode
+                        Do Until objBreakNode Is Nothing
+                            strKey = CStr(objBreakNode.KeyValue).Trim
 
 
                             objTOtBreakNode = .InsertAtBack("0", strKey, Nothing)
 
                             If m_ExObj Is Nothing Then m_ExObj = .ErrorException
                             If Not .ErrorException Is Nothing Then Exit Do
-                            m_varFromList = m_varFromList.NextNode
+                            objBreakNode = objBreakNode.NextNode
                         Loop
                     End If
                 End If
@@ -153,7 +153,7 @@ Public Class BuildReportTotalBreakList
     Private Sub SetupTotalCellSubElement(ByVal clDetailCell As CListNode, ByRef clTotCell As CListNode)
         '///Purpose: Copy and build the total cell sub element
 
-        Dim m_Child As CListNode = Nothing
+        Dim clDetailChild As CListNode = Nothing
         Dim TempCollection As CList
         Dim objFindNode As CSearchNode
         Dim objChildNode As CListNode
@@ -166,9 +166,9 @@ Public Class BuildReportTotalBreakList
         Try
             '///scan the detail cell sub element
             TempCollection.HeaderNode = clTotCell.FirstChildNode
-            m_Child = clDetailCell.FirstChildNode
-            Do Until m_Child Is Nothing
-                objFindNode = objSearchList.InsertAtBack(m_Child.KeyValue, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
+            clDetailChild = clDetailCell.FirstChildNode
+            Do Until clDetailChild Is Nothing
+                objFindNode = objSearchList.InsertAtBack(clDetailChild.KeyValue, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
                 ' Only the first failure is kept, so a success here does not reset it.
                 If m_ExObj Is Nothing Then m_ExObj = objSearchList.ErrorException
                 If objSearchList.ErrorException Is Nothing Then
@@ -176,17 +176,17 @@ Public Class BuildReportTotalBreakList
                     If m_ExObj Is Nothing Then m_ExObj = TempCollection.ErrorException
                     If TempCollection.ErrorException Is Nothing Then
                         If objChildNode Is Nothing Then
-                            objChildNode = TempCollection.InsertAtBack(m_Child.DataValue, m_Child.KeyValue, m_Child.AttributeValue)
+                            objChildNode = TempCollection.InsertAtBack(clDetailChild.DataValue, clDetailChild.KeyValue, clDetailChild.AttributeValue)
                             If m_ExObj Is Nothing Then m_ExObj = TempCollection.ErrorException
                             If Not TempCollection.ErrorException Is Nothing Then Throw TempCollection.ErrorException
-                            objChildNode.FirstChildNode = m_Child.FirstChildNode
+                            objChildNode.FirstChildNode = clDetailChild.FirstChildNode
                         End If
                     Else
                         Throw TempCollection.ErrorException
                     End If
                 End If
                 objSearchList.Dispose()
-                m_Child = m_Child.NextNode
+                clDetailChild = clDetailChild.NextNode
             Loop
 
         Catch ex As System.Exception
@@ -203,21 +203,21 @@ Public Class BuildReportTotalBreakList
 
     Private Sub SetupTotalCellAttribute(ByVal clDetailCell As CListNode, ByRef clTotCell As CListNode)
         '///Purpose: Copy & Setup the total cell attribute
-        Dim m_DEnum As System.Collections.IDictionaryEnumerator
+        Dim objAttrEnum As System.Collections.IDictionaryEnumerator
         Try
             '///setup attribute information
             If Not clDetailCell.AttributeValue Is Nothing Then
-                m_DEnum = clDetailCell.AttributeValue.GetEnumerator()
+                objAttrEnum = clDetailCell.AttributeValue.GetEnumerator()
                 Do _
-                Until Not m_DEnum.MoveNext()
+                Until Not objAttrEnum.MoveNext()
                     With clTotCell
                         If Not .AttributeValue Is Nothing Then
-                            If Not .AttributeValue.ContainsKey(m_DEnum.Key) Then
-                                .AttributeValue.Add(m_DEnum.Key, m_DEnum.Value)
+                            If Not .AttributeValue.ContainsKey(objAttrEnum.Key) Then
+                                .AttributeValue.Add(objAttrEnum.Key, objAttrEnum.Value)
                             End If
                         Else
                             .AttributeValue = New System.Collections.Hashtable
-                            .AttributeValue.Add(m_DEnum.Key, m_DEnum.Value)
+                            .AttributeValue.Add(objAttrEnum.Key, objAttrEnum.Value)
                         End If
                     End With
                 Loop
@@ -237,14 +237,14 @@ Public Class BuildReportTotalBreakList
         Dim SearchList As CSearchList
         Dim objSearchNode As CSearchNode
         Dim varFromList As CListNode = Nothing
-        Dim m_strKey As String
-        m_strKey = ""
+        Dim strKey As String
+        strKey = ""
         objSearchNode = Nothing
         varFromList = Nothing
         SearchList = New CSearchList
         Try
             With SearchList
-                m_strKey = CStr(cNode.KeyValue)
+                strKey = CStr(cNode.KeyValue)
                 ' The search path is the report key, then report_detail, then the group's own key,
                 ' so the detail cell must carry exactly the same key as the control break group
                 ' node. Each step runs only while the search list has no error.
@@ -256,7 +256,7 @@ Public Class BuildReportTotalBreakList
                 End If
 
                 If .ErrorException Is Nothing Then
-                    objSearchNode = .InsertAtBack(m_strKey, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
+                    objSearchNode = .InsertAtBack(strKey, CListEnum.SearchByWhichItem.KeySearch, CListEnum.SearchResultOption.Equal)
                 Else
                     m_ExObj = .ErrorException
                 End If
