@@ -91,7 +91,6 @@ Public Class BuildReportTotalBreakList
         '///Purpose: Add a TOtalBreak Node in the specified Node
 
         Dim TotBreakCollection As CList
-        Dim objTOtBreakNode As CListNode
         Dim objBreakNode As CListNode
         Dim strKey As String = "" 'DF 210 13 FEB 2005 ADD A VARIABLE
         TotBreakCollection = New CList
@@ -104,7 +103,7 @@ Public Class BuildReportTotalBreakList
                 ' wrapper is dropped.
                 .HeaderNode = refNode
                 ''DF 210 13 FEB 2005
-                objTOtBreakNode = .InsertAtBack("0", strKey, Nothing)
+                .InsertAtBack("0", strKey, Nothing)
                 ' A group without children gets its first child here, so the new head goes back
                 ' to the caller's FirstChildNode.
                 refNode = .HeaderNode
@@ -123,7 +122,7 @@ Public Class BuildReportTotalBreakList
                             strKey = CStr(objBreakNode.KeyValue).Trim
 
 
-                            objTOtBreakNode = .InsertAtBack("0", strKey, Nothing)
+                            .InsertAtBack("0", strKey, Nothing)
 
                             If m_ExObj Is Nothing Then m_ExObj = .ErrorException
                             If Not .ErrorException Is Nothing Then Exit Do
