@@ -211,10 +211,10 @@ Public Class BuildControlBreakList
 
     Private Sub CheckWhetherNeedControlBreak(ByVal strSQL As String)
 
-        Dim strSql_FS As String = ""
-        Dim strSql_FSTr As String = ""
-        Dim intIdx_FS As Integer = -1
-        Dim intCharCnt_FS As Integer = -1
+        Dim strLowerSQL As String = ""
+        Dim strOrderByFields As String = ""
+        Dim intStartIdx As Integer = -1
+        Dim intCharCnt As Integer = -1
 
         Try
 
@@ -223,16 +223,16 @@ Public Class BuildControlBreakList
             If Not (strSQL Is Nothing) Then
                 ' Lower-casing makes the "order by" match case-insensitive, so the field keys are
                 ' built in lower case.
-                strSql_FS = strSQL.Trim.ToLower
+                strLowerSQL = strSQL.Trim.ToLower
 
-                If strSql_FS.IndexOf("order by") >= 0 Then
+                If strLowerSQL.IndexOf("order by") >= 0 Then
                     ' Example: in "select a from t order by a, b desc" the start lands just past
                     ' "order by " (8 characters plus the space), so "a, b desc" is passed on.
-                    intIdx_FS = strSql_FS.IndexOf("order by") + "order by".Length + 1
-                    intCharCnt_FS = strSql_FS.Length - intIdx_FS
-                    strSql_FSTr = strSql_FS.Substring(intIdx_FS, intCharCnt_FS)
+                    intStartIdx = strLowerSQL.IndexOf("order by") + "order by".Length + 1
+                    intCharCnt = strLowerSQL.Length - intStartIdx
+                    strOrderByFields = strLowerSQL.Substring(intStartIdx, intCharCnt)
 
-                    BuildupControlBreakList(strSql_FSTr)
+                    BuildupControlBreakList(strOrderByFields)
                 End If
             End If
 
