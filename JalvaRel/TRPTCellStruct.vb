@@ -68,8 +68,8 @@ Public Class TRPTCellStruct
 			m_Col2 = csngDefaultValue 
 			m_Row1 = csngDefaultValue 
 			m_Row2 = csngDefaultValue 
-			m_CellWidth = 000 
-			m_CellHeight = 000 
+			m_CellWidth = 0 
+			m_CellHeight = 0 
 			m_ContentType = TRPTCellEnum.CellType.Text 
 			m_ContentJustify = TRPTCellEnum.CellJustify.Left 
 			m_ContentFormat = "" 
@@ -79,7 +79,7 @@ Public Class TRPTCellStruct
 			m_bgColor = "" 
 			m_ContentValue = "" 
 			m_LineColor = "" 
-			m_LineWidth = 000 
+			m_LineWidth = 0 
 			m_blnShowErrOnScreen = False 
 			m_ErrLogFile = "" 
 			m_ExObj = Nothing 
