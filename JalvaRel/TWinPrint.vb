@@ -1224,7 +1224,7 @@ Public Class TWinPrint
         Dim cnLRelation As CListNode
         Dim strFontSize As String, strFontName As String, strKey As String, strValue As String
         Dim strPrintTotal As String, strPrtSubTotal As String
-        Dim strLnyBfr As String, strLnyAfr As String, strIsShowOnBreak As String
+        Dim strLineBefore As String, strLineAfter As String, strIsShowOnBreak As String
         Dim sngLeftMargin As Single = ev.MarginBounds.Left
         Dim sngRightMargin As Single = ev.MarginBounds.Right
         Dim strFormulaExp As String
@@ -1325,16 +1325,16 @@ Public Class TWinPrint
                                     cstVal.CellShowOnBreak = "no"
                             End Select
                         Case "line_before"
-                            strLnyBfr = strValue.ToLower
-                            Select Case strLnyBfr
+                            strLineBefore = strValue.ToLower
+                            Select Case strLineBefore
                                 Case "yes", "y", "t", "true"
                                     cstVal.LineBefore = "yes"
                                 Case Else
                                     cstVal.LineBefore = "no"
                             End Select
                         Case "line_after"
-                            strLnyAfr = strValue.ToLower
-                            Select Case strLnyAfr
+                            strLineAfter = strValue.ToLower
+                            Select Case strLineAfter
                                 Case "yes", "y", "t", "true"
                                     cstVal.LineAfter = "yes"
                                 Case Else
