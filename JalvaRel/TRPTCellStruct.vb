@@ -63,7 +63,7 @@ Public Class TRPTCellStruct
 		''' Restores every field to its default. The constructor runs this, and so does CopyFrom
 		''' when given Nothing.
 		''' </summary>
-		Private Sub InitialProperty_Value() 
+		Private Sub InitialPropertyValue() 
 			m_Col1 = csngDefaultValue 
 			m_Col2 = csngDefaultValue 
 			m_Row1 = csngDefaultValue 
@@ -495,7 +495,7 @@ Public Class TRPTCellStruct
 		Public Sub New() 
 			MyBase.New() 
 			
-			InitialProperty_Value() 
+			InitialPropertyValue() 
 		End Sub 
 
 
@@ -587,7 +587,7 @@ Public Class TRPTCellStruct
 					
 					objCellStruct = Nothing 
 				Else 
-					InitialProperty_Value() 
+					InitialPropertyValue() 
 				End If 
 				' The image held before is this cell's own copy, so it is released once replaced.
 				If objOldImage IsNot Nothing AndAlso objOldImage IsNot m_ContentImage Then objOldImage.Dispose() 
