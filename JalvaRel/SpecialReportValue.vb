@@ -1,4 +1,3 @@
-Imports JalvaRel.TRPTXML
 Imports System.Data
 Imports System.Data.OracleClient
 Imports SolvoRio
@@ -263,12 +262,12 @@ Public Class SpecialReportValue
             ByVal strField As String) As Boolean
 
         '---Declaration
-        Dim blnNotfound As Boolean = False
+        Dim blnFound As Boolean = False
 
         Try
             For Each dc As DataColumn In dtObj.Columns
                 If dc.ColumnName.ToLower = strField.ToLower.Trim Then
-                    blnNotfound = True
+                    blnFound = True
                     Exit For
                 End If
             Next
@@ -280,7 +279,7 @@ Public Class SpecialReportValue
 
         End Try
 
-        Return blnNotfound
+        Return blnFound
 
 
     End Function
@@ -1021,11 +1020,11 @@ Public Class SpecialReportValue
             As System.Drawing.Image
 
         '---Declaration
-        Dim intRtn As System.Drawing.Image = Nothing
+        Dim imgRtn As System.Drawing.Image = Nothing
         Dim BeginSectPos As Integer = -1
         Dim EndSectPos As Integer = -1
         Dim nLengthOfBeginSymbol As Integer = cstrRptVarBeginSymbol.Length
-        Dim nLengthOfEndSymbol As Integer = 0
+        Dim nLengthOfLastRtn As Integer = 0
         Dim objFillPattern As StringFormatPattern.StringFillPattern _
                 = Nothing
 
@@ -1056,11 +1055,11 @@ Public Class SpecialReportValue
 
 
                 'EndSectionPos - 1 - (EndSectionPos + 1)
-                nLengthOfEndSymbol = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
-                If nLengthOfEndSymbol > 0 Then
+                nLengthOfLastRtn = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
+                If nLengthOfLastRtn > 0 Then
                     strLastRtn = strIn.Substring( _
                                                 EndSectPos + nLengthOfBeginSymbol, _
-                                                nLengthOfEndSymbol)
+                                                nLengthOfLastRtn)
                 End If
 
                 'Prepare the variable name
@@ -1076,7 +1075,7 @@ Public Class SpecialReportValue
                     strVariable = PareseSQLContent.PareseSQLText.ParseSQL(strVariable)
                 End If
 
-                intRtn = GetSQLImageValue(strVariable, strPattern)
+                imgRtn = GetSQLImageValue(strVariable, strPattern)
             End If
 
         Catch objException As Exception
@@ -1084,7 +1083,7 @@ Public Class SpecialReportValue
         End Try
 
 
-        Return intRtn
+        Return imgRtn
 
     End Function
 
@@ -1101,7 +1100,7 @@ Public Class SpecialReportValue
         Dim BeginSectPos As Integer = -1
         Dim EndSectPos As Integer = -1
         Dim nLengthOfBeginSymbol As Integer = cstrRptVarBeginSymbol.Length
-        Dim nLengthOfEndSymbol As Integer = 0
+        Dim nLengthOfLastRtn As Integer = 0
         Dim objFillPattern As StringFormatPattern.StringFillPattern _
                 = Nothing
         Dim strValue As String = ""
@@ -1129,11 +1128,11 @@ Public Class SpecialReportValue
 
 
                 'EndSectionPos - 1 - (EndSectionPos + 1)
-                nLengthOfEndSymbol = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
-                If nLengthOfEndSymbol > 0 Then
+                nLengthOfLastRtn = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
+                If nLengthOfLastRtn > 0 Then
                     strLastRtn = strIn.Substring( _
                                                 EndSectPos + nLengthOfBeginSymbol, _
-                                                nLengthOfEndSymbol)
+                                                nLengthOfLastRtn)
                 End If
 
                 'Prepare the variable name
@@ -1169,7 +1168,7 @@ Public Class SpecialReportValue
         Dim BeginSectPos As Integer = -1
         Dim EndSectPos As Integer = -1
         Dim nLengthOfBeginSymbol As Integer = cstrRptConstBeginSymbol.Length
-        Dim nLengthOfEndSymbol As Integer = 0
+        Dim nLengthOfLastRtn As Integer = 0
         Dim objFillPattern As StringFormatPattern.StringFillPattern = Nothing
         Dim strVariable As String = ""
         Dim strPattern As String = ""
@@ -1197,11 +1196,11 @@ Public Class SpecialReportValue
 
 
                 'EndSectionPos - 1 - (EndSectionPos + 1)
-                nLengthOfEndSymbol = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
-                If nLengthOfEndSymbol > 0 Then
+                nLengthOfLastRtn = strIn.Length - (EndSectPos + nLengthOfBeginSymbol)
+                If nLengthOfLastRtn > 0 Then
                     strLastRtn = strIn.Substring( _
                                                 EndSectPos + nLengthOfBeginSymbol, _
-                                                nLengthOfEndSymbol)
+                                                nLengthOfLastRtn)
                 End If
 
                 'Prepare the variable name

@@ -206,7 +206,7 @@ Public Class TWinPrint
         Dim clnNode As CListNode = Nothing
         Try
             '--
-            Me.m_RptBreak = CType(0, Single)
+            Me.m_RptBreak = 0
             '--
             With clsSearch
                 csnSearch = .InsertAtBack(Me.m_CurrRptKey, CListEnum.SearchByWhichItem.KeySearch, _
@@ -949,7 +949,7 @@ Public Class TWinPrint
         ' reloaded here, because printing from the preview dialog prints the same document
         ' again and raises this event a second time. The printer is selected first, because
         ' the paper sizes and resolutions read after it come from the selected printer.
-        Dim strOnePrinter As String = "", strOneSQL As String = "", strOneSQLDBType As String = ""
+        Dim strOneConnect As String = "", strOneSQL As String = "", strOneSQLDBType As String = ""
         Dim rtSqlPS As ReportSQL = Nothing, blnLndScp As Boolean = False
         ' This is the document's own settings object, so the changes below apply to it
         ' directly.
@@ -1009,13 +1009,13 @@ Public Class TWinPrint
             Me.m_pd.DefaultPageSettings = pgSetting
 
             '-- To Get Main SQL statement
-            Call Me.GetSQLInfo("mainsql", strOnePrinter, strOneSQL, strOneSQLDBType)
-            ' strOnePrinter holds the main query's connection string here, as returned by
+            Call Me.GetSQLInfo("mainsql", strOneConnect, strOneSQL, strOneSQLDBType)
+            ' strOneConnect holds the main query's connection string here, as returned by
             ' GetSQLInfo. The main query's table is added to m_MainDataSet first, so it is
             ' Tables(0) for PrintReportDetail.
             rtSqlPS = New ReportSQL(Me.m_CurrRptKey, Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
             With rtSqlPS
-                .GetSQLDataSet("mainsql", strOneSQLDBType, strOnePrinter, strOneSQL, Me.m_MainDataSet)
+                .GetSQLDataSet("mainsql", strOneSQLDBType, strOneConnect, strOneSQL, Me.m_MainDataSet)
                 If .ErrorException IsNot Nothing Then
                     ' Recorded before the throw so the catch below does not log it a second
                     ' time.
@@ -1224,9 +1224,9 @@ Public Class TWinPrint
         Dim cnLRelation As CListNode
         Dim strFontSize As String, strFontName As String, strKey As String, strValue As String
         Dim strPrintTotal As String, strPrtSubTotal As String
-        Dim strLnyBfr As String, strLnyAfr As String, strIsShowOnBreak As String
-        Dim strLeftMargin As Single = ev.MarginBounds.Left
-        Dim strRightMargin As Single = ev.MarginBounds.Right
+        Dim strLineBefore As String, strLineAfter As String, strIsShowOnBreak As String
+        Dim sngLeftMargin As Single = ev.MarginBounds.Left
+        Dim sngRightMargin As Single = ev.MarginBounds.Right
         Dim strFormulaExp As String
 
         Try
@@ -1289,8 +1289,8 @@ Public Class TWinPrint
                                 ' Row justification spans the full margin width and overrides
                                 ' col1 and cellwidth. Margins from 100 to 750 give col1 100
                                 ' and width 650.
-                                cstVal.CellColumn1 = strLeftMargin
-                                cstVal.CellWidth = strRightMargin - strLeftMargin
+                                cstVal.CellColumn1 = sngLeftMargin
+                                cstVal.CellWidth = sngRightMargin - sngLeftMargin
                             End If
 
                         Case "content_format"
@@ -1315,7 +1315,7 @@ Public Class TWinPrint
                                 cstVal.CellLineWidth = CType(strValue, System.Single)
                             End If
                         Case "show_onbreak"
-                            strIsShowOnBreak = CType(strValue, String).ToLower
+                            strIsShowOnBreak = strValue.ToLower
                             Select Case strIsShowOnBreak
                                 ' show_onbreak, line_before and line_after accept yes, y, t or
                                 ' true. An empty value means no.
@@ -1325,23 +1325,23 @@ Public Class TWinPrint
                                     cstVal.CellShowOnBreak = "no"
                             End Select
                         Case "line_before"
-                            strLnyBfr = CType(strValue, String).ToLower
-                            Select Case strLnyBfr
+                            strLineBefore = strValue.ToLower
+                            Select Case strLineBefore
                                 Case "yes", "y", "t", "true"
                                     cstVal.LineBefore = "yes"
                                 Case Else
                                     cstVal.LineBefore = "no"
                             End Select
                         Case "line_after"
-                            strLnyAfr = CType(strValue, String).ToLower
-                            Select Case strLnyAfr
+                            strLineAfter = strValue.ToLower
+                            Select Case strLineAfter
                                 Case "yes", "y", "t", "true"
                                     cstVal.LineAfter = "yes"
                                 Case Else
                                     cstVal.LineAfter = "no"
                             End Select
                         Case "print_subtotal"
-                            strPrtSubTotal = CType(strValue, String).ToLower
+                            strPrtSubTotal = strValue.ToLower
                             Select Case strPrtSubTotal
                                 ' For print_subtotal, print_total and formula, an empty value
                                 ' means yes.
@@ -1351,7 +1351,7 @@ Public Class TWinPrint
                                     cstVal.PrintSubTotal = "no"
                             End Select
                         Case "print_total"
-                            strPrintTotal = CType(strValue, String).ToLower
+                            strPrintTotal = strValue.ToLower
                             Select Case strPrintTotal
                                 Case "yes", "y", "t", "true", ""
                                     cstVal.PrintTotal = "yes"
@@ -1361,7 +1361,7 @@ Public Class TWinPrint
                         Case "total_field_type"
                             cstVal.TotalFieldType = strValue
                         Case "formula"
-                            strFormulaExp = CType(strValue, String).ToLower
+                            strFormulaExp = strValue.ToLower
                             Select Case strFormulaExp
                                 Case "yes", "y", "t", "true", ""
                                     cstVal.FormulaExpression = "yes"
@@ -1451,8 +1451,7 @@ Public Class TWinPrint
                     rtnHeight = pf.GetHeight(ev.Graphics)
                 End If
 
-                Dim ptRectangle As New System.Drawing.RectangleF(rtnLeftCol, rtnTopRow, rtnWidth, rtnHeight)
-                PRect = ptRectangle
+                PRect = New System.Drawing.RectangleF(rtnLeftCol, rtnTopRow, rtnWidth, rtnHeight)
 
             End With
 
@@ -1573,7 +1572,7 @@ Public Class TWinPrint
         Try
             pen = New Pen(fgColor, sngLineWidth)
             If Not bgColor.IsEmpty Then
-                Call FillEllispeF(e, rectF, bgColor)
+                Call FillEllipseF(e, rectF, bgColor)
             End If
 
             If sngLineWidth > 0.0 Then
@@ -1594,7 +1593,7 @@ Public Class TWinPrint
 
     '-- Fuc: Fill the ellipse base on the given parameter
     '--
-    Private Sub FillEllispeF(ByVal e As Graphics, ByVal rectF As System.Drawing.RectangleF, ByVal rectColor As Color)
+    Private Sub FillEllipseF(ByVal e As Graphics, ByVal rectF As System.Drawing.RectangleF, ByVal rectColor As Color)
         Dim br As SolidBrush = New SolidBrush(rectColor)
 
         Try
@@ -1874,7 +1873,7 @@ Public Class TWinPrint
                             Throw speRptValue.ErrorException
                         End If
                     Case Else
-                        rtString = .CellContent.ToString
+                        rtString = .CellContent
                 End Select
 
             End With
@@ -1937,8 +1936,7 @@ Public Class TWinPrint
                     ' Only non-blank values are evaluated, and only after blanking, so a
                     ' suppressed value is never evaluated.
                     fm = New FormulaEvaluate.FormulaEvaluate(strVal, Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
-                    Dim rsFormula As Double = fm.Evaluate(Nothing)
-                    strVal = rsFormula.ToString
+                    strVal = fm.Evaluate(Nothing).ToString
                 End If
 
                 '-- Apply output pattern
@@ -1976,8 +1974,7 @@ Public Class TWinPrint
         ' Fills strIn into strPattern from the left, following the rules of StringFillPattern.
         Dim strPt As New StringFormatPattern.StringFillPattern(strIn, strPattern, _
                             StringFormatPattern.StringFillPatternEnum.FillStringDirection.FromLeft)
-        Dim strRtn As String = strPt.PatternResult
-        Return strRtn
+        Return strPt.PatternResult
     End Function
 
     '-- Func: Print the text bases on the given point
@@ -2021,8 +2018,7 @@ Public Class TWinPrint
                 '-- Evaluate the formula if need to be
                 If .FormulaExpression = "yes" AndAlso strVal.Trim <> "" Then
                     fm = New FormulaEvaluate.FormulaEvaluate(strVal, Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
-                    Dim rsFormula As Double = fm.Evaluate(Nothing)
-                    strVal = rsFormula.ToString
+                    strVal = fm.Evaluate(Nothing).ToString
                 End If
 
                 '-- Apply output pattern
@@ -2369,8 +2365,8 @@ Public Class TWinPrint
         ' if it also prints its subtotal or total.
         Dim strCellID As String = "", cstCell As TRPTCellStruct = Nothing
         Dim cnCell As CListNode = Nothing
-        Dim blnPrintLineFlag As Boolean = False, blnOnlyOneBreak As Boolean = False, strFir As String = ""
-        Dim strSec As String = "", blnNeedPrintBreakLine As Boolean = True
+        Dim blnPrintLineFlag As Boolean = False, blnOnlyOneBreak As Boolean = False, strFieldName As String = ""
+        Dim strValue As String = "", blnNeedPrintBreakLine As Boolean = True
 
         Try
             If Not cnLoop Is Nothing Then
@@ -2378,7 +2374,7 @@ Public Class TWinPrint
             End If
             Do While Not cnCell Is Nothing
                 blnPrintLineFlag = False    'reset flag
-                strFir = ""
+                strFieldName = ""
                 '-- here node key value is the cell(.*)
                 strCellID = CType(cnCell.KeyValue, String).Trim
                 cstCell = New TRPTCellStruct(Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
@@ -2444,14 +2440,14 @@ Public Class TWinPrint
                                 cstCell.CellColumn2 = cstCell.CellColumn1 + cstCell.CellWidth
                             End If
                             '-- test whether is the break should be executed
-                            Call Me.GetPrintCellCurrentFieldAndValue(cstCell, strFir, strSec, _
+                            Call Me.GetPrintCellCurrentFieldAndValue(cstCell, strFieldName, strValue, _
                                                                     blnPrintTotal)
                             '-- the break will be printed only when according break field
                             ' is before the given strBreakField
                             If Not blnPrintTotal Then
                                 ' Same rule as for the figures: no line is drawn for cells
                                 ' whose field comes after strBreakField in the break list.
-                                Call Me.CheckBreakFieldSeq(strFir, strBreakField, blnNeedPrintBreakLine)
+                                Call Me.CheckBreakFieldSeq(strFieldName, strBreakField, blnNeedPrintBreakLine)
                             Else
                                 blnNeedPrintBreakLine = True
                             End If
@@ -2635,7 +2631,7 @@ Public Class TWinPrint
         Dim cstCell As TRPTCellStruct = Nothing, cnCell As CListNode = Nothing
         Dim blnPrintFlag As Boolean = False, blnOnlyOne As Boolean
         Dim strCellID As String, strCtrlFldName As String = ""
-        Dim strIsPrinted As String, strFir As String
+        Dim strTotalValue As String, strValue As String
 
         Try
             '--
@@ -2677,7 +2673,7 @@ Public Class TWinPrint
                                 blnOnlyOne = True
                             End If
                             Call Me.GetPrintCellCurrentFieldAndValue(cstCell, strCtrlFldName, _
-                                                                     strFir, blnPrinttotal)
+                                                                     strValue, blnPrinttotal)
                             If Not blnPrinttotal Then
                                 ' A subtotal is skipped for cells whose field comes after
                                 ' strBreakField in the break list (see CheckBreakFieldSeq).
@@ -2691,8 +2687,8 @@ Public Class TWinPrint
                             ' accumulating.
                             If blnNeedPrint Then
                                 '-- then change the break line before and after the total break value
-                                Call Me.FindOutTotalBreakValue(strCellID, strBreakField, strIsPrinted)
-                                cstCell.CellContent = strIsPrinted
+                                Call Me.FindOutTotalBreakValue(strCellID, strBreakField, strTotalValue)
+                                cstCell.CellContent = strTotalValue
                                 ' Forced to Text so PrintCell draws the figure whatever
                                 ' content_type the cell has.
                                 cstCell.CellContentType = TRPTCellEnum.CellType.Text
@@ -3233,7 +3229,7 @@ Public Class TWinPrint
         Dim dlMarginRight As Single = ev.MarginBounds.Right
         Dim PFont As Font = Me.m_DefaultFont
         Dim rtnRect As New System.Drawing.RectangleF()
-        Dim sngLineWidth As Single = CType(1, Single), rtnCellColor As Color = System.Drawing.Color.Empty
+        Dim sngLineWidth As Single = 1, rtnCellColor As Color = System.Drawing.Color.Empty
         Dim rtnCellLineColor As Color = System.Drawing.Color.Empty, rtnFGC As Color = System.Drawing.Color.Empty
         Dim blnPrint As Boolean = True, sngCurrentYpos As Single
 
@@ -3353,24 +3349,24 @@ Public Class TWinPrint
                             If .CellLineWidth > 0.0 Then
                                 sngLineWidth = .CellLineWidth
                             End If
-                            Dim strRow1 As Single, strRow2 As Single
+                            Dim sngRow1 As Single, sngRow2 As Single
                             ' A row that is not given defaults to the current position, which
                             ' gives a horizontal line there.
                             If .CellRow1 >= 0 Then
-                                strRow1 = .CellRow1
+                                sngRow1 = .CellRow1
                             Else
-                                strRow1 = yPos
+                                sngRow1 = yPos
                             End If
                             If .CellRow2 >= 0 Then
-                                strRow2 = .CellRow2
+                                sngRow2 = .CellRow2
                             Else
-                                strRow2 = yPos
+                                sngRow2 = yPos
                             End If
 
                             Call Me.PrintContentLine(ev.Graphics, rtnCellLineColor, .CellColumn1, _
-                                                        strRow1, _
+                                                        sngRow1, _
                                                         .CellColumn2, _
-                                                        strRow2, _
+                                                        sngRow2, _
                                                         sngLineWidth)
                             '-- Reset the next printed position in this case
                             'here you need to have a line width count as well
@@ -3378,7 +3374,7 @@ Public Class TWinPrint
                                 ' A line without a fixed row advances the position by its
                                 ' height plus its width. A horizontal line at 300 with width 1
                                 ' moves the next line to 301.
-                                sngCurrentYpos = yPos + ((strRow2 - strRow1) + sngLineWidth)
+                                sngCurrentYpos = yPos + ((sngRow2 - sngRow1) + sngLineWidth)
                                 If strPrintingTotal <> "1" Then
                                     If sngLastPrintedPos.CompareTo(sngCurrentYpos) < 0 Then
                                         sngLastPrintedPos = sngCurrentYpos
@@ -3641,24 +3637,24 @@ Public Class TWinPrint
                             ByVal rcNode As TRPTCellListNode) As TRPTCellListNode
         ' Linear search of the previous row's cells by CellID. Returns Nothing when no cell
         ' has that id.
-        Dim rtcStncNode As TRPTCellListNode = Nothing, blnFound As Boolean = False
+        Dim rcPrevNode As TRPTCellListNode = Nothing, blnFound As Boolean = False
         Try
             '-- Search the previous cell immediate node
             If Not PrevCellList Is Nothing Then
-                rtcStncNode = PrevCellList.HeaderNode
-                While (Not rtcStncNode Is Nothing) And (Not blnFound)
-                    With rtcStncNode
+                rcPrevNode = PrevCellList.HeaderNode
+                While (Not rcPrevNode Is Nothing) And (Not blnFound)
+                    With rcPrevNode
                         If .ReportCell.CellID = rcNode.ReportCell.CellID Then
                             blnFound = True
                         Else
-                            rtcStncNode = .NextNode
+                            rcPrevNode = .NextNode
                         End If
                     End With
                 End While
             End If
 
             If Not blnFound Then
-                rtcStncNode = Nothing
+                rcPrevNode = Nothing
             End If
 
         Catch ex As Exception
@@ -3667,7 +3663,7 @@ Public Class TWinPrint
 
             End If
         End Try
-        Return rtcStncNode
+        Return rcPrevNode
     End Function
 
     '-- Func: Print ReportDetail
@@ -3691,10 +3687,10 @@ Public Class TWinPrint
         Dim sngStartBreakLine As Single = sngPrintedPos
         ' Holds the previous row's cells so repeated values can be blanked. It is local, so
         ' the first row on each page has no previous row and prints every label.
-        Dim bkCellList As TRPTCellLinkedList = Nothing, cnCellList As TRPTCellLinkedList = Nothing
+        Dim bkCellList As TRPTCellLinkedList = Nothing, prevCellList As TRPTCellLinkedList = Nothing
         Dim blnSameCellID As Boolean = False, pBKCell As TRPTCellStruct = Nothing
         Dim crcPrev As TRPTCellListNode = Nothing, crc As TRPTCellListNode = Nothing
-        Dim cCellList As CListNode = Nothing
+        Dim cnCell As CListNode = Nothing
 
         Try
             '-- Do while to print line only when it rolls to next page
@@ -3712,24 +3708,24 @@ Public Class TWinPrint
                 '-- find the child node start label
                 Call Me.SearchReportNode("report_detail", cnDetail)
                 If Not cnDetail Is Nothing Then
-                    cCellList = cnDetail.FirstChildNode
+                    cnCell = cnDetail.FirstChildNode
                 End If
 
-                ' One list is reused for every row. Its nodes are handed to cnCellList at the
+                ' One list is reused for every row. Its nodes are handed to prevCellList at the
                 ' end of each pass and its header is cleared.
                 If bkCellList Is Nothing Then
                     bkCellList = New TRPTCellLinkedList
                 End If
 
-                Do While Not cCellList Is Nothing
-                    strCellID = CType(cCellList.KeyValue, String).Trim
+                Do While Not cnCell Is Nothing
+                    strCellID = CType(cnCell.KeyValue, String).Trim
                     cstCell = New TRPTCellStruct(Me.m_blnShowErrOnScreen, Me.m_ErrLogFile)
                     If strCellID.IndexOf("cell") >= 0 Then
                         '-- determine whether the cell is visible
                         cstCell.CellID = strCellID
-                        Call Me.GetCellLocation(ev, cCellList, yPos, cstCell, blnIncrementLine)
-                        If Not cCellList.FirstChildNode Is Nothing Then
-                            Call Me.GetCellRelevantInfo(ev, cCellList.FirstChildNode, cstCell)
+                        Call Me.GetCellLocation(ev, cnCell, yPos, cstCell, blnIncrementLine)
+                        If Not cnCell.FirstChildNode Is Nothing Then
+                            Call Me.GetCellRelevantInfo(ev, cnCell.FirstChildNode, cstCell)
                             '-- To Verify if this is a control break point
                             bkCellList.InsertAtBack(cstCell)
                             ' This may print subtotals and break lines for the groups this row
@@ -3749,7 +3745,7 @@ Public Class TWinPrint
                         cstCell = Nothing
                     End If
                     ' -- Move the the Next cnell node 
-                    cCellList = cCellList.NextNode
+                    cnCell = cnCell.NextNode
                 Loop
 
                 '-- Scan through the break list for value
@@ -3762,8 +3758,8 @@ Public Class TWinPrint
                     '-- find out the previous detail cell with the same cellid as
                     '   inlist loop level node
                     pBKCell = Nothing
-                    If Not cnCellList Is Nothing Then
-                        crcPrev = Me.SearchPreviousCellList(cnCellList, crc)
+                    If Not prevCellList Is Nothing Then
+                        crcPrev = Me.SearchPreviousCellList(prevCellList, crc)
                         pBKCell = crcPrev.ReportCell
                     End If
 
@@ -3776,14 +3772,14 @@ Public Class TWinPrint
                     crc = crc.NextNode
                 End While
 
-                '-- Here if cnCellList is nothing then create it
+                '-- Here if prevCellList is nothing then create it
                 '   then assign all of new bkCellList value to it
-                If cnCellList Is Nothing Then
-                    cnCellList = New TRPTCellLinkedList
+                If prevCellList Is Nothing Then
+                    prevCellList = New TRPTCellLinkedList
                 End If
-                ' The nodes now belong to cnCellList. Clearing bkCellList's header makes the
+                ' The nodes now belong to prevCellList. Clearing bkCellList's header makes the
                 ' next row start a new chain instead of appending to this one.
-                cnCellList.HeaderNode = bkCellList.HeaderNode
+                prevCellList.HeaderNode = bkCellList.HeaderNode
                 If bkCellList IsNot Nothing Then
                     bkCellList.HeaderNode = Nothing
                 End If
@@ -3805,7 +3801,7 @@ Public Class TWinPrint
                 ' Tables(0) is the main query, loaded first in BeginPrint. With an empty table
                 ' Count - 1 is -1, so the loop ends after its first pass. After the last row the
                 ' totals follow on this page, even when it is full.
-                If Me.m_CurrentMainSQLRow >= CType(Me.m_MainDataSet.Tables(0).Rows.Count - 1, Integer) Then
+                If Me.m_CurrentMainSQLRow >= Me.m_MainDataSet.Tables(0).Rows.Count - 1 Then
                     blnBK = False
                     Exit Sub
                 Else

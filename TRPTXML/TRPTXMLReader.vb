@@ -299,12 +299,12 @@ Public Class TRPTXMLReader
         Dim ChildXMLList As CList 'used to store the current list to be searched which starts for next searching
         Dim SearchList As CSearchList
         Dim CurNode As CListNode 'used to hold the object of the current inserted node
-        Dim ChildNode As CListNode 'used to hold the object of the child node
+        Dim ParentNode As CListNode 'used to hold the object of the parent node
         Dim LevelNode As CListNode 'used to walk the nodes of one level in searching
         Dim SearchNode As CSearchNode 'used to walk the search list
         Dim xmlAttributes As Hashtable 'to store the attribute
         Dim elementCount As Integer 'used to count the number of element level
-        Dim tempelementCount As Integer 'used to copy the last element count
+        Dim prevElementCount As Integer 'used to copy the last element count
         Dim strKey As String
         Dim strNodeKey As String 'element name with its id value
         Dim strElementSearchKey As String
@@ -313,11 +313,11 @@ Public Class TRPTXMLReader
         ReservedXMLChk = New TRPTReservedXMLElement
 
         elementCount = 0
-        tempelementCount = 0
+        prevElementCount = 0
         strElementSearchKey = ""
         SearchList = Nothing
         CurNode = Nothing
-        ChildNode = Nothing
+        ParentNode = Nothing
         ChildXMLList = Nothing
         xmlAttributes = Nothing
 
@@ -354,7 +354,7 @@ Public Class TRPTXMLReader
 
                             ' With WhitespaceHandling.All, whitespace-only runs arrive as
                             ' Whitespace or SignificantWhitespace nodes. This Select ignores them,
-                            ' so they never overwrite DataValue. tempelementCount is still updated
+                            ' so they never overwrite DataValue. prevElementCount is still updated
                             ' after them.
                             Case XmlNodeType.Element
                                 'if element is begin
@@ -365,7 +365,7 @@ Public Class TRPTXMLReader
                                 ' parent's child chain only while one child is inserted, and it is
                                 ' cleared before each new element.
                                 ChildXMLList.HeaderNode = Nothing
-                                ChildNode = Nothing
+                                ParentNode = Nothing
 
                                 If xmlAttributes IsNot Nothing Then
 
@@ -406,7 +406,7 @@ Public Class TRPTXMLReader
 
                                         'add the attribute to hash table
                                         'get attribute name
-                                        xmlAttributes.Add(.Name.ToString.ToLower.Trim, .Value.ToString.Trim)
+                                        xmlAttributes.Add(.Name.ToLower.Trim, .Value.Trim)
 
                                     Loop
 
@@ -432,7 +432,7 @@ Public Class TRPTXMLReader
                                     If strElementSearchKey <> "" Then
 
                                         'if the element count is increased
-                                        If elementCount > tempelementCount Then
+                                        If elementCount > prevElementCount Then
 
                                             'add new search node
                                             AddSearchListNode(strElementSearchKey, SearchByWhichItem.KeySearch, _
@@ -472,28 +472,28 @@ Public Class TRPTXMLReader
                                         LevelNode = m_XMLList.HeaderNode
                                         SearchNode = SearchList.HeaderNode
                                         Do While SearchNode IsNot Nothing
-                                            ChildNode = Nothing
+                                            ParentNode = Nothing
                                             Do While LevelNode IsNot Nothing
-                                                If SearchNode.SearchValue.CompareTo(LevelNode.KeyValue) = 0 Then ChildNode = LevelNode
+                                                If SearchNode.SearchValue.CompareTo(LevelNode.KeyValue) = 0 Then ParentNode = LevelNode
                                                 LevelNode = LevelNode.NextNode
                                             Loop
-                                            If ChildNode Is Nothing Then Exit Do
-                                            LevelNode = ChildNode.FirstChildNode
+                                            If ParentNode Is Nothing Then Exit Do
+                                            LevelNode = ParentNode.FirstChildNode
                                             SearchNode = SearchNode.NextNode
                                         Loop
 
                                         If m_XMLList.ErrorException Is Nothing Then
 
-                                            If ChildNode IsNot Nothing Then
+                                            If ParentNode IsNot Nothing Then
 
                                                 ' AfterCurrentNode at LastNode appends after the parent's last child.
                                                 ' The header is written back to FirstChildNode
                                                 ' because inserting into an empty chain creates that
                                                 ' header.
-                                                If ChildNode.FirstChildNode IsNot Nothing Then
+                                                If ParentNode.FirstChildNode IsNot Nothing Then
 
                                                     'add parent head node
-                                                    ChildXMLList.HeaderNode = ChildNode.FirstChildNode
+                                                    ChildXMLList.HeaderNode = ParentNode.FirstChildNode
 
                                                 End If
 
@@ -506,7 +506,7 @@ Public Class TRPTXMLReader
                                                     If CurNode IsNot Nothing Then
 
                                                         'set child node item
-                                                        ChildNode.FirstChildNode = ChildXMLList.HeaderNode
+                                                        ParentNode.FirstChildNode = ChildXMLList.HeaderNode
 
                                                     Else
 
@@ -547,7 +547,7 @@ Public Class TRPTXMLReader
 
                                     ' Text goes to the most recently inserted node. It is trimmed,
                                     ' and a later text run replaces an earlier one.
-                                    CurNode.DataValue = .Value.ToString.Trim
+                                    CurNode.DataValue = .Value.Trim
 
                                 End If
 
@@ -560,7 +560,7 @@ Public Class TRPTXMLReader
                                 ' When the depth falls below the previous node's depth, the last
                                 ' pushed key is popped and becomes the search key again. This
                                 ' keeps the path in step with the parent of the next sibling.
-                                If elementCount < tempelementCount Then
+                                If elementCount < prevElementCount Then
 
                                     If Not SearchList.IsNull Then
 
@@ -588,7 +588,7 @@ Public Class TRPTXMLReader
                     End With
 
                     'copy last element count
-                    tempelementCount = elementCount
+                    prevElementCount = elementCount
 
                 Loop
 
@@ -789,11 +789,7 @@ Public Class TRPTXMLReader
     Private Sub AddSearchListNode(ByVal strSearchKey As String, ByVal SearchItem As SearchByWhichItem, _
                                     ByVal CompareOption As SearchResultOption, ByRef SearchList As CSearchList)
 
-        Dim newSearchNode As CSearchNode
-
-        newSearchNode = Nothing
-
-        newSearchNode = SearchList.InsertAtBack(strSearchKey, SearchItem, CompareOption)
+        SearchList.InsertAtBack(strSearchKey, SearchItem, CompareOption)
 
     End Sub
 
