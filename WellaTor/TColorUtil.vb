@@ -78,7 +78,7 @@ ErrorHandler:
 
     End Function
 
-    Public Shared Function SetColorAlphaBendFromName(ByVal strColor1 As String,
+    Public Shared Function SetColorAlphaBlendFromName(ByVal strColor1 As String,
                                                      ByVal strColor2 As String,
                                                      ByVal strColor3 As String,
                                                      ByVal strColor4 As String) As Color
@@ -155,7 +155,7 @@ ErrorHandler:
     ''' Applies a transparency level to a named color. For example, intAlpha 128 with "Red" gives
     ''' A=128, R=255, G=0, B=0.
     ''' </summary>
-    Public Shared Function SetColorAlphaBendFromName(ByVal intAlpha As Integer,
+    Public Shared Function SetColorAlphaBlendFromName(ByVal intAlpha As Integer,
                                                      ByVal strColorName As String) As Color
 
         Dim objColor As Color

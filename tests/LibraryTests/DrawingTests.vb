@@ -18,13 +18,13 @@ Public Class DrawingTests
         Assert.False(TColorUtil.ColorNameExist("no-such-colour"))
         Assert.Equal(Color.SteelBlue.ToArgb, TColorUtil.SetColorFromName(" SteelBlue ").ToArgb)
         Assert.Equal(Color.Black.ToArgb, TColorUtil.SetColorFromName("no-such-colour").ToArgb)
-        Assert.Equal(Color.FromArgb(128, 255, 0, 0), TColorUtil.SetColorAlphaBendFromName(128, "Red"))
-        Assert.Equal(Color.FromArgb(64, 0, 0, 0), TColorUtil.SetColorAlphaBendFromName(64, "no-such-colour"))
+        Assert.Equal(Color.FromArgb(128, 255, 0, 0), TColorUtil.SetColorAlphaBlendFromName(128, "Red"))
+        Assert.Equal(Color.FromArgb(64, 0, 0, 0), TColorUtil.SetColorAlphaBlendFromName(64, "no-such-colour"))
     End Sub
 
     ' Alpha from the first colour, red, green and blue from the others; an unknown name is black.
     <Fact>
     Public Sub FourNameAlphaBlendTakesOneChannelFromEachColour()
-        Assert.Equal(Color.FromArgb(0, 0, 255, 255), TColorUtil.SetColorAlphaBendFromName("Transparent", "no-such-colour", "Lime", "Blue"))
+        Assert.Equal(Color.FromArgb(0, 0, 255, 255), TColorUtil.SetColorAlphaBlendFromName("Transparent", "no-such-colour", "Lime", "Blue"))
     End Sub
 End Class
